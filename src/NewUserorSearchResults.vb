@@ -1,0 +1,207 @@
+Imports TALMEBEX.Infrastructure.Layout
+Imports TALMEBEX.Infrastructure.Control
+Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
+Imports TALMEBEX.SystemWide.SearchUsers.Interface.BusinessEntities
+
+Imports Microsoft.Practices.CompositeUI
+Imports Microsoft.Practices.CompositeUI.SmartParts
+Imports Microsoft.Practices.ObjectBuilder
+
+<SmartPart()> _
+Partial Public Class NewUserorSearchResults
+    Inherits BaseClass_Form
+    Implements IUserProperties
+#Region "private variables"
+    Private _presenter As UserPropertiesPresenter
+    Dim _bsjobDescription As New BindingSource
+    Dim _bsStaffStatus As New BindingSource
+    Dim _bsStaffType As New BindingSource
+    Dim _bsTreeViewData As New BindingSource
+    Private _readOnly As Boolean = True
+    Private _clinic As New cClinicStaff
+    Private _deactivateBFPC As Boolean = False
+    Dim _clinicIDAdded As New ArrayList
+    Dim _itemAdded As Boolean
+    Private _clinicStfp As New ClientList(Of cClinicStaff)
+#End Region
+    ''' <summary>
+    ''' A form can only be hosted inside another control once TopLevel is False, which is how this
+    ''' smart part is shown.
+    ''' </summary>
+    Public Sub New()
+        ' This call is required by the designer.
+        InitializeComponent()
+        ' Add any initialization after the InitializeComponent() call.
+        Me.TopLevel = False
+    End Sub
+    ''' <summary>
+    ''' ObjectBuilder builds a new presenter here, and the setter hands this view back to it.
+    ''' </summary>
+    <CreateNew()> _
+Public WriteOnly Property Presenter() As UserPropertiesPresenter
+        Set(ByVal value As UserPropertiesPresenter)
+            _presenter = value
+            _presenter.View = Me
+
+        End Set
+    End Property
+    ''' <summary>
+    ''' BindTreeview reads the presenter's TreeViewData and Data, so it has to run after
+    ''' OnViewReady.
+    ''' </summary>
+    Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        _presenter.OnViewReady()
+        MyBase.OnLoad(e)
+        BindTreeview()
+        Me.txtFirstName.Focus()
+    End Sub
+    Protected Overrides Sub OnShown(ByVal e As System.EventArgs)
+        MyBase.OnShown(e)
+        txtFirstName.Focus()
+        ' When no access entry comes back, the editable state is left as it was.
+        Dim _unit As TALMEBEX.Infrastructure.Interface.IUnitAccess = _presenter.Setsecurity("User Properties")
+        If _unit IsNot Nothing Then
+            _canEdit = _unit.CanEdit
+            MakeReadOnly(Not _canEdit)
+        End If
+        ' This guard skips an empty tree, because Nodes(0) would throw.
+        If treOrganizationClinics.TopNode IsNot Nothing Then
+            treOrganizationClinics.Nodes(0).EnsureVisible()
+            treOrganizationClinics.Refresh()
+        End If
+    End Sub
+    Private ReadOnly Property CurrentMessage() As TALMEBEX.SystemWide.SearchUsers.Interface.BusinessEntities.cStaffPerson Implements IUserProperties.CurrentMessage
+
+        Get
+
+            ' BindingSource.Current is Nothing while the list is empty.
+            Return bsUserProperties.Current
+        End Get
+    End Property
+    Public Sub setFocus() Implements IUserProperties.setFocus
+        txtFocus.Focus()
+    End Sub
+    Public Sub SetCursor(ByVal theCursor As System.Windows.Forms.Cursor) Implements IUserProperties.SetCursor
+        Me.Cursor = theCursor
+    End Sub
+    Public Sub BindData() Implements IUserProperties.BindData
+        ' When no staff person is loaded, AddNew creates a blank record through the AddingNew
+        ' handler, and e-mail stays disabled for that record.
+        If _presenter.currentEntity IsNot Nothing AndAlso _presenter.currentEntity.cStaffPersonList.Count <> 0 Then
+            bsUserProperties.DataSource = _presenter.Data
+            Me.hpHelp.SetHelpKeyword(Me, "/System_Administration_Panels/System_Wide_Panels/User_Properties_Panel.htm")
+        Else
+            bsUserProperties.DataSource = _presenter.Data
+            bsUserProperties.AddNew()
+            btnSendEmail.Enabled = False
+            Me.hpHelp.SetHelpKeyword(Me, "/System_Administration_Panels/System_Wide_Panels/New_User_Panel.htm")
+        End If
+
+        Me._bsjobDescription.DataSource = _presenter.jobDescriptionAll.cCodeList
+        Me._bsStaffStatus.DataSource = _presenter.staffStatus.cCodeList
+        Me._bsStaffType.DataSource = _presenter.staffTypeAll.cCodeList
+        BindCombobox()
+        Me.txtFirstName.Focus()
+    End Sub
+    Private Sub PrepareToClose() Implements IUserProperties.PrepareToClose
+        If bsUserProperties IsNot Nothing Then
+            ' Change events are turned off before the reference is dropped, so bound controls do
+            ' not react while the panel closes.
+            bsUserProperties.RaiseListChangedEvents = False
+            bsUserProperties = Nothing
+        End If
+        If extBase IsNot Nothing Then
+            extBase.CleanUp()
+            extBase.Dispose()
+            extBase = Nothing
+        End If
+
+    End Sub
+    Private Sub BindCombobox()
+        Me.cboStatus.DisplayMember = "LongDc"
+        Me.cboStatus.ValueMember = "AssignedCd"
+        Me.cboStatus.DataSource = CType(_bsStaffStatus, BindingSource)
+
+        Me.cboJobTitle.DisplayMember = "LongDc"
+        Me.cboJobTitle.ValueMember = "AssignedCd"
+        ' Job title and staff type are given both the full list and the active list, while status
+        ' is bound straight to its list.
+        Me.cboJobTitle.MyList = CType(_bsjobDescription, BindingSource)
+        Me.cboJobTitle.MyActiveList = _presenter.jobDescriptionActive.cCodeList
+
+        Me.cboStaffType.DisplayMember = "LongDc"
+        Me.cboStaffType.ValueMember = "AssignedCd"
+        Me.cboStaffType.MyList = CType(_bsStaffType, BindingSource)
+        Me.cboStaffType.MyActiveList = _presenter.staffTypeActive.cCodeList
+
+    End Sub
+    Private Sub BindTreeview()
+        Try
+            treOrganizationClinics.ReadOnly = False
+            treOrganizationClinics.ClearSelection()
+            ' If there is no staff record, the call at the end is skipped and this empty bind
+            ' stays in effect.
+            treOrganizationClinics.BindData(Nothing, "", 0)
+            treOrganizationClinics.CheckBoxes = True
+
+            ' Local agencies form the top level and their clinics are linked through
+            ' cClinicListList. Setting Group.Group to Nothing stops the nesting at two levels.
+            treOrganizationClinics.Group = New TALMEBEX.Infrastructure.Control.Group
+            treOrganizationClinics.Group.RelationName = "cClinicListList"
+            treOrganizationClinics.Group.DisplayMember = "ClinicFFID_ClinicName"
+            treOrganizationClinics.Group.ValueMember = "ID"
+            treOrganizationClinics.Group.Group = Nothing
+            treOrganizationClinics.DisplayMember = "LocalAgency_FFID_Name"
+            treOrganizationClinics.ValueMember = "ID"
+            treOrganizationClinics.DataSource = _presenter.TreeViewData
+            treOrganizationClinics.ReadOnly = False
+            If _presenter.Data.cStaffPersonList.Count > 0 Then
+                ' Only the first staff person's clinics are checked, matching each Cln_ID to a
+                ' node's ID.
+                treOrganizationClinics.BindData(_presenter.Data.cStaffPersonList(0).cClinicStaffList, "Cln_ID", 0)
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+#Region "bindsourceevents"
+    Private Sub bsUserProperties_AddingNew(ByVal sender As Object, ByVal e As System.ComponentModel.AddingNewEventArgs) Handles bsUserProperties.AddingNew
+        e.NewObject = _presenter.CreateData()
+        txtFirstName.Focus()
+    End Sub
+    Private Sub bsUserProperties_PositionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles bsUserProperties.PositionChanged
+        Dim pos As Integer = bsUserProperties.Position
+        ' This makes the bound controls re-read the record that is now current.
+        bsUserProperties.ResetItem(pos)
+
+    End Sub
+#End Region
+#Region "treeview"
+
+    Private Sub treOrganizationClinics_NodeChecked(ByVal sender As Object, ByVal e As TALMEBEX.Infrastructure.Interface.EventArgs(Of String, Boolean)) Handles treOrganizationClinics.NodeChecked
+        ' e.First must be a GUID string, or New Guid throws.
+        Dim guClnId As Guid = New Guid(e.First)
+        AssignClincs(guClnId, False)
+    End Sub
+    ''' <summary>
+    ''' Any mouse or key input on the tree clears _readOnly, which starts as True.
+    ''' </summary>
+    Private Sub treOrganizationClinics_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles treOrganizationClinics.MouseClick
+        _readOnly = False
+    End Sub
+    Private Sub treOrganizationClinics_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles treOrganizationClinics.MouseDown
+        _readOnly = False
+    End Sub
+
+    Private Sub treOrganizationClinics_NodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles treOrganizationClinics.NodeMouseClick
+
+        _readOnly = False
+        _presenter.blnClnId = True
+        txtFocus.Focus()
+    End Sub
+    Private Sub treOrganizationClinics_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles treOrganizationClinics.KeyPress
+        _readOnly = False
+    End Sub
+
+#End Region
+End Class
