@@ -8,6 +8,6 @@ Public Interface IUserClinicPermissions
     ''' <summary>
     ''' Read-only, so callers can read the staff person shown but cannot replace it.
     ''' </summary>
-    ReadOnly Property currentEntity() As SearchUsers.Interface.BusinessEntities.cStaffPerson
+    ReadOnly Property currentEntity() As [Interface].BusinessEntities.cStaffPerson
 
 End Interface

@@ -9,7 +9,7 @@ Public Interface IUserProperties
     ''' <summary>
     ''' Despite its name, this returns the staff person, not a message.
     ''' </summary>
-    ReadOnly Property CurrentMessage() As SearchUsers.Interface.BusinessEntities.cStaffPerson
+    ReadOnly Property CurrentMessage() As [Interface].BusinessEntities.cStaffPerson
 
     Sub userDeactivate()
     Sub removeItem()
