@@ -176,6 +176,110 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
 
     End Sub
 #End Region
+#Region "view members"
+    ''' <summary>
+    ''' The status code that makes a user inactive.
+    ''' </summary>
+    Private Const InactiveStatus As String = "Inactive"
+
+    Protected Overrides Sub MakeReadOnly(ByVal value As Boolean) Implements IUserProperties.MakeReadOnly
+        For Each box As TextBox In New TextBox() {txtFirstName, txtMiddleInitial, txtLastName, txtLastNameSuffix, txtEmailAddress, txtUserID}
+            box.ReadOnly = value
+        Next
+        cboStatus.ReadOnly = value
+        cboJobTitle.ReadOnly = value
+        cboStaffType.ReadOnly = value
+        chkPasswordLocked.Enabled = Not value
+        btnResetPassword.Enabled = Not value
+        treOrganizationClinics.ReadOnly = value
+        ' A user not yet saved gets no account e-mail.
+        btnSendEmail.Enabled = Not value AndAlso CurrentMessage IsNot Nothing AndAlso Not CurrentMessage.isNew
+    End Sub
+
+    ''' <summary>
+    ''' Takes every clinic off the user, as the deactivation question asks.
+    ''' </summary>
+    Public Sub userDeactivate() Implements IUserProperties.userDeactivate
+        For Each clinic As cClinicStaff In CurrentMessage.cClinicStaffList.ToArray()
+            AssignClincs(clinic.Cln_ID, True)
+        Next
+        treOrganizationClinics.BindData(Nothing, "", 0)
+    End Sub
+
+    ''' <summary>
+    ''' Drops the unsaved changes: the loaded values come back and so do the clinics as loaded.
+    ''' </summary>
+    Public Sub removeItem() Implements IUserProperties.removeItem
+        Dim person As cStaffPerson = CurrentMessage
+        If person Is Nothing Then Return
+        Dim personProperties As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(person)
+        For Each original As KeyValuePair(Of String, Object) In person.OriginalValues
+            personProperties(original.Key).SetValue(person, original.Value)
+        Next
+        For Each clinic As cClinicStaff In person.cClinicStaffList.Where(Function(c) c.isNew).ToArray()
+            person.cClinicStaffList.Remove(clinic)
+        Next
+        For Each clinic As cClinicStaff In person.cClinicStaffDeletedList.ToArray()
+            person.cClinicStaffList.Add(clinic)
+        Next
+        person.cClinicStaffDeletedList.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' Assigns the clinic to the user when it is not assigned, else takes it away; with
+    ''' removeOnly it is only taken away. A saved assignment taken away goes to the deleted list,
+    ''' and comes back from there when the clinic is assigned again.
+    ''' </summary>
+    Private Sub AssignClincs(ByVal clinicID As Guid, ByVal removeOnly As Boolean)
+        Dim person As cStaffPerson = CurrentMessage
+        If person Is Nothing Then Return
+        Dim assigned As cClinicStaff = person.cClinicStaffList.FirstOrDefault(Function(c) c.Cln_ID = clinicID)
+        If assigned IsNot Nothing Then
+            person.cClinicStaffList.Remove(assigned)
+            If Not assigned.isNew Then person.cClinicStaffDeletedList.Add(assigned)
+        ElseIf Not removeOnly Then
+            Dim removed As cClinicStaff = person.cClinicStaffDeletedList.FirstOrDefault(Function(c) c.Cln_ID = clinicID)
+            If removed IsNot Nothing Then
+                person.cClinicStaffDeletedList.Remove(removed)
+                person.cClinicStaffList.Add(removed)
+            Else
+                person.cClinicStaffList.Add(New cClinicStaff With {.isNew = True, .ID = Guid.NewGuid(), .Cln_ID = clinicID, .StfP_ID = person.ID})
+            End If
+        End If
+    End Sub
+
+    Private Sub bsUserProperties_ListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs) Handles bsUserProperties.ListChanged
+        If CurrentMessage IsNot Nothing Then _presenter.Validate(CurrentMessage)
+    End Sub
+
+    Private Sub btnResetPassword_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnResetPassword.Click
+        _presenter.ResetPassword()
+        bsUserProperties.ResetCurrentItem()
+    End Sub
+
+    Private Sub btnSendEmail_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSendEmail.Click
+        bsUserProperties.EndEdit()
+        _presenter.sendEmail(txtUserID.Text)
+    End Sub
+
+    ''' <summary>
+    ''' When the user sets an active user inactive: an active peer counselor is refused and keeps
+    ''' the status; otherwise the clinic assignments may be removed.
+    ''' </summary>
+    Private Sub cboStatus_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboStatus.SelectedValueChanged
+        Dim person As cStaffPerson = CurrentMessage
+        If person Is Nothing OrElse Not String.Equals(CStr(cboStatus.SelectedValue), InactiveStatus, StringComparison.OrdinalIgnoreCase) _
+            OrElse String.Equals(person.Status, InactiveStatus, StringComparison.OrdinalIgnoreCase) Then Return
+        If person.cBFPCList.Any(Function(b) b.cBFPCDetailList.Any(Function(d) Not d.DeactivationDt.HasValue OrElse d.DeactivationDt.Value > Date.Now)) Then
+            _deactivateBFPC = _presenter.raiseConfirmation(person.FirstName & " " & person.LastName)
+            If Not _deactivateBFPC Then
+                cboStatus.SelectedValue = person.Status
+                Return
+            End If
+        End If
+        If person.cClinicStaffList.Count > 0 Then _presenter.raiseMessages()
+    End Sub
+#End Region
 #Region "treeview"
 
     Private Sub treOrganizationClinics_NodeChecked(ByVal sender As Object, ByVal e As TALMEBEX.Infrastructure.Interface.EventArgs(Of String, Boolean)) Handles treOrganizationClinics.NodeChecked

@@ -287,4 +287,121 @@ Partial Public Class UserClinicPermissions
     End Sub
 
 #End Region
+#Region "Bind data, handlers and role assignment"
+    ''' <summary>
+    ''' The UI output key of the user permissions report.
+    ''' </summary>
+    Private Const UserPermissionsReport As Byte = 1
+
+    Public Sub Binddata() Implements IUserClinicPermissions.Binddata
+        Me.bsUserCliniPermissions.DataSource = _presenter.Data
+        BindLocalAgency()
+    End Sub
+
+    ''' <summary>
+    ''' Binds the saved user again, keeping the agency and clinic shown.
+    ''' </summary>
+    Public Sub refreshBindData() Implements IUserClinicPermissions.refreshBindData
+        Dim agencyIndex As Integer = Me.cboLocalAgency.SelectedIndex
+        Dim clinicIndex As Integer = Me.cboClinic.SelectedIndex
+        Binddata()
+        If agencyIndex > 0 AndAlso agencyIndex < Me.cboLocalAgency.Items.Count Then Me.cboLocalAgency.SelectedIndex = agencyIndex
+        If clinicIndex >= 0 AndAlso clinicIndex < Me.cboClinic.Items.Count Then Me.cboClinic.SelectedIndex = clinicIndex
+        If Me.cboClinic.SelectedValue IsNot Nothing Then BindChkLstBox(Me.cboClinic.SelectedValue.ToString)
+    End Sub
+
+    ''' <summary>
+    ''' The user's assignment to the clinic, Nothing when the clinic is not assigned.
+    ''' </summary>
+    Private Function ClinicStaffOf(ByVal clinicID As Guid) As cClinicStaff
+        Return _presenter.Data.cStaffPersonList(0).cClinicStaffList.FirstOrDefault(Function(c) c.Cln_ID = clinicID)
+    End Function
+
+    Private Sub cboClinic_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Me.cboClinic.SelectedValue IsNot Nothing Then BindChkLstBox(Me.cboClinic.SelectedValue.ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Runs once a role's check has changed: a newly checked role is given to the clinic (to every
+    ''' clinic while assign-to-all is on), then the roles are checked against the rules.
+    ''' </summary>
+    Private Sub chklstAssignedRoles_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If _checkedItem Then
+            _checkedItem = False
+            If chkAssignRoles.Checked Then
+                AssignRolesToAll()
+            ElseIf Me.cboClinic.SelectedValue IsNot Nothing Then
+                Assignroles(CType(Me.cboClinic.SelectedValue, Guid))
+            End If
+        End If
+        Dim clinicStaff As cClinicStaff = Nothing
+        If Me.cboClinic.SelectedValue IsNot Nothing Then clinicStaff = ClinicStaffOf(CType(Me.cboClinic.SelectedValue, Guid))
+        _presenter.Validate(clinicStaff, Me.chklstAssignedRoles.GetSelectedList(Of cAvailableRole)())
+    End Sub
+
+    Private Sub chklstAssignedRoles_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        chklstAssignedRoles_SelectedValueChanged(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' Saves first when needed, then asks for the user's permissions report.
+    ''' </summary>
+    Private Sub btnPrintUserPermissions_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If currentEntity Is Nothing OrElse Not _presenter.callChecksave() Then Return
+        Dim parameters As New Hashtable
+        parameters.Add("StfpID", currentEntity.ID)
+        parameters.Add("UserID", currentEntity.UserID)
+        _presenter.GenerateReport(UserPermissionsReport, parameters)
+    End Sub
+
+    Private Sub bsUserCliniPermissions_ListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs)
+        If currentEntity IsNot Nothing Then _presenter.Validate(currentEntity.cClinicStaffList.FirstOrDefault(), Me.chklstAssignedRoles.GetSelectedList(Of cAvailableRole)())
+    End Sub
+
+    ''' <summary>
+    ''' Takes every role that is not checked off every clinic of the user.
+    ''' </summary>
+    Public Sub UnAssignRolesToAll()
+        For index As Integer = 0 To Me.chklstAssignedRoles.Items.Count - 1
+            If Me.chklstAssignedRoles.GetItemChecked(index) Then Continue For
+            For i As Integer = 0 To Me.cboLocalAgency.Items.Count - 1
+                For Each clinicItem As cClinicList In _presenter(i)
+                    unAsssignRoles(index, clinicItem.ID)
+                Next
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Takes the role at the list index off the clinic; a saved role goes to the deleted list.
+    ''' </summary>
+    Public Sub unAsssignRoles(ByVal index As Integer, ByVal clinicID As Guid)
+        Dim role As cAvailableRole = CType(Me.chklstAssignedRoles.Items(index), cAvailableRole)
+        Dim clinicStaff As cClinicStaff = ClinicStaffOf(clinicID)
+        If clinicStaff Is Nothing Then Return
+        For Each assigned As cClinicStaffRole In clinicStaff.cClinicStaffRoleList.Where(Function(r) r.Role_ID = role.ID).ToArray()
+            clinicStaff.cClinicStaffRoleList.Remove(assigned)
+            If Not assigned.isNew Then clinicStaff.cClinicStaffRoleDeletedList.Add(assigned)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Gives the clinic every checked role it lacks; a role taken off before comes back from the
+    ''' deleted list.
+    ''' </summary>
+    Public Sub Assignroles(ByVal clinicID As Guid)
+        Dim clinicStaff As cClinicStaff = ClinicStaffOf(clinicID)
+        If clinicStaff Is Nothing Then Return
+        For Each role As cAvailableRole In Me.chklstAssignedRoles.GetSelectedList(Of cAvailableRole)()
+            If clinicStaff.cClinicStaffRoleList.Any(Function(r) r.Role_ID = role.ID) Then Continue For
+            Dim removed As cClinicStaffRole = clinicStaff.cClinicStaffRoleDeletedList.FirstOrDefault(Function(r) r.Role_ID = role.ID)
+            If removed IsNot Nothing Then
+                clinicStaff.cClinicStaffRoleDeletedList.Remove(removed)
+                clinicStaff.cClinicStaffRoleList.Add(removed)
+            Else
+                clinicStaff.cClinicStaffRoleList.Add(New cClinicStaffRole With {.isNew = True, .ID = Guid.NewGuid(), .ClnStfp_ID = clinicStaff.ID, .Role_ID = role.ID, .Status = "A"})
+            End If
+        Next
+    End Sub
+#End Region
 End Class
