@@ -24,7 +24,7 @@ Namespace TALMEBEX.StandIns
         ''' <summary>The data every stand-in shares, loaded on first use.</summary>
         Public Shared Property Current As StandInData
             Get
-                If _current Is Nothing Then _current = Load(Path.Combine(Path.GetDirectoryName(GetType(StandInData).Assembly.Location), "StandInData.xml"))
+                If _current Is Nothing Then _current = Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "StandInData.xml"))
                 Return _current
             End Get
             Set(value As StandInData)

@@ -1,0 +1,70 @@
+Imports System.IO
+Imports System.Reflection
+Imports TALMEBEX.Shell
+Imports TALMEBEX.StandIns
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The host as Sub Main starts it, on fresh stand-in data, with its window shown; message boxes
+''' that a step opens are answered by the test.
+''' </summary>
+Public Class HostRun
+    Implements IDisposable
+
+    Public ReadOnly Data As StandInData
+    Public ReadOnly Shell As ShellForm
+    Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "useradmin-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(Folder)
+        Data = StandInData.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "StandInData.xml"))
+        StandInData.Current = Data
+        Shell = Host.Start(Data, Path.Combine(Folder, "mail"), Path.Combine(Folder, "reports.log"))
+        Shell.Show()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The view shown in the workspace.</summary>
+    Public Function View(Of T As Form)() As T
+        Return Shell.Workspace.Controls.OfType(Of T)().Single()
+    End Function
+
+    Public Function Messages() As String()
+        Return Shell.Controls.OfType(Of ListBox)().Single().Items.Cast(Of String)().ToArray()
+    End Function
+
+    Public Function Staff(userID As String) As Services.SystemAdministration.BusinessObjects.StaffPerson
+        Return Data.Staff.Single(Function(person) person.UserID = userID)
+    End Function
+
+    ''' <summary>
+    ''' Runs the step; each message box it opens is answered with the next answer (OK when none
+    ''' is left). Gives the texts of the boxes in order.
+    ''' </summary>
+    Public Shared Function Answering(stepToRun As Action, ParamArray answers As DialogResult()) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim pending As New Queue(Of DialogResult)(answers)
+        Dim timer As New Timer With {.Interval = 30}
+        AddHandler timer.Tick,
+            Sub()
+                For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                    Dim text As FieldInfo = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                    shown.Add(CStr(text.GetValue(box)))
+                    box.DialogResult = If(pending.Count > 0, pending.Dequeue(), DialogResult.OK)
+                Next
+            End Sub
+        timer.Start()
+        Try
+            stepToRun()
+        Finally
+            timer.Dispose()
+        End Try
+        Return shown
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Shell.Dispose()
+        Directory.Delete(Folder, True)
+    End Sub
+End Class
