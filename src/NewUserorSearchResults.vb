@@ -86,12 +86,15 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
     End Sub
     Public Sub BindData() Implements IUserProperties.BindData
         ' When no staff person is loaded, AddNew creates a blank record through the AddingNew
-        ' handler, and e-mail stays disabled for that record.
+        ' handler, and e-mail stays disabled for that record. DataMember is set again because
+        ' Mono drops the designer's one while the data source is still a Type.
         If _presenter.currentEntity IsNot Nothing AndAlso _presenter.currentEntity.cStaffPersonList.Count <> 0 Then
             bsUserProperties.DataSource = _presenter.Data
+            bsUserProperties.DataMember = "cStaffPersonList"
             Me.hpHelp.SetHelpKeyword(Me, "/System_Administration_Panels/System_Wide_Panels/User_Properties_Panel.htm")
         Else
             bsUserProperties.DataSource = _presenter.Data
+            bsUserProperties.DataMember = "cStaffPersonList"
             bsUserProperties.AddNew()
             btnSendEmail.Enabled = False
             Me.hpHelp.SetHelpKeyword(Me, "/System_Administration_Panels/System_Wide_Panels/New_User_Panel.htm")
@@ -249,7 +252,10 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
     End Sub
 
     Private Sub bsUserProperties_ListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs) Handles bsUserProperties.ListChanged
-        If CurrentMessage IsNot Nothing Then _presenter.Validate(CurrentMessage)
+        ' The user added or changed is validated; other changes come while the list is swapped.
+        If (e.ListChangedType <> System.ComponentModel.ListChangedType.ItemAdded AndAlso e.ListChangedType <> System.ComponentModel.ListChangedType.ItemChanged) OrElse e.NewIndex < 0 Then Return
+        Dim person As cStaffPerson = TryCast(bsUserProperties(e.NewIndex), cStaffPerson)
+        If person IsNot Nothing Then _presenter.Validate(person)
     End Sub
 
     Private Sub btnResetPassword_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnResetPassword.Click

@@ -52,6 +52,8 @@ Public Class SearchUsers
         ' When data is Nothing the grid keeps its previous rows.
         If _presenter.data IsNot Nothing Then
             bsSearchResult.DataSource = _presenter.data
+            ' Mono drops the designer's DataMember while the data source is still a Type.
+            bsSearchResult.DataMember = "cStaffPersonSearchResultList"
         End If
         With cboLocalAgency
             ' The members are set before DataSource so the list binds once with them.

@@ -295,6 +295,8 @@ Partial Public Class UserClinicPermissions
 
     Public Sub Binddata() Implements IUserClinicPermissions.Binddata
         Me.bsUserCliniPermissions.DataSource = _presenter.Data
+        ' Mono drops the designer's DataMember while the data source is still a Type.
+        Me.bsUserCliniPermissions.DataMember = "cStaffPersonList"
         BindLocalAgency()
     End Sub
 

@@ -16,7 +16,11 @@ Public Class HostRun
     Public ReadOnly Shell As ShellForm
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "useradmin-" & Guid.NewGuid().ToString("N"))
 
+    Private ReadOnly _failures As New List(Of Exception)
+    Private ReadOnly _failed As Threading.ThreadExceptionEventHandler = Sub(sender, e) _failures.Add(e.Exception)
+
     Public Sub New()
+        AddHandler Application.ThreadException, _failed
         Directory.CreateDirectory(Folder)
         Data = StandInData.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "StandInData.xml"))
         StandInData.Current = Data
@@ -32,6 +36,12 @@ Public Class HostRun
 
     Public Function Messages() As String()
         Return Shell.Controls.OfType(Of ListBox)().Single().Items.Cast(Of String)().ToArray()
+    End Function
+
+    ''' <summary>Whether the navigation node with the key can be chosen.</summary>
+    Public Function NodeOn(key As String) As Boolean
+        Dim tree As TreeView = Shell.Controls.OfType(Of TreeView)().Single()
+        Return tree.Nodes.Find(key, True).Single().Tag Is Nothing
     End Function
 
     Public Function Staff(userID As String) As Services.SystemAdministration.BusinessObjects.StaffPerson
@@ -63,8 +73,17 @@ Public Class HostRun
         Return shown
     End Function
 
+    ''' <summary>Calls a control's protected On... method, as the control does when the user acts.</summary>
+    Public Shared Sub Raise(control As Object, method As String, e As EventArgs)
+        control.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(control, {e})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Fails with the first exception the window's event handlers threw.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveHandler Application.ThreadException, _failed
         Shell.Dispose()
+        If _failures.Count > 0 Then Throw New AggregateException(_failures)
         Directory.Delete(Folder, True)
     End Sub
 End Class

@@ -239,6 +239,27 @@ Namespace TALMEBEX.Infrastructure.Control
         Public Property RowEditing As Integer = -1
         Public Property RowValid As Boolean = True
 
+        Private _boundSource As BindingSource
+
+        Protected Overrides Sub OnDataSourceChanged(e As System.EventArgs)
+            MyBase.OnDataSourceChanged(e)
+            Dim source As BindingSource = TryCast(DataSource, BindingSource)
+            If source Is _boundSource Then Return
+            If _boundSource IsNot Nothing Then RemoveHandler _boundSource.DataMemberChanged, AddressOf Rebind
+            _boundSource = source
+            If source IsNot Nothing Then AddHandler source.DataMemberChanged, AddressOf Rebind
+        End Sub
+
+        ''' <summary>
+        ''' Mono binds the columns to the list's properties only when the source is set, so a
+        ''' source whose member changes is set again.
+        ''' </summary>
+        Private Sub Rebind(sender As Object, e As System.EventArgs)
+            Dim source As Object = DataSource
+            DataSource = Nothing
+            DataSource = source
+        End Sub
+
         ''' <summary>The product's plain grid look: no row resizing or column reordering.</summary>
         Public Sub SetGridStyle()
             BorderStyle = BorderStyle.FixedSingle
