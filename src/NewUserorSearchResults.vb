@@ -260,7 +260,8 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
 
     Private Sub btnResetPassword_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnResetPassword.Click
         _presenter.ResetPassword()
-        bsUserProperties.ResetCurrentItem()
+        ' The whole record is shown again: Mono refreshes no control for a changed current item.
+        bsUserProperties.ResetBindings(False)
     End Sub
 
     Private Sub btnSendEmail_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSendEmail.Click

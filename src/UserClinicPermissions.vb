@@ -357,7 +357,10 @@ Partial Public Class UserClinicPermissions
     End Sub
 
     Private Sub bsUserCliniPermissions_ListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs)
-        If currentEntity IsNot Nothing Then _presenter.Validate(currentEntity.cClinicStaffList.FirstOrDefault(), Me.chklstAssignedRoles.GetSelectedList(Of cAvailableRole)())
+        ' Once the user is bound, a clinic without a role is reported.
+        If e.ListChangedType <> System.ComponentModel.ListChangedType.Reset Then Return
+        Dim person As cStaffPerson = Me.bsUserCliniPermissions.List.OfType(Of cStaffPerson)().FirstOrDefault()
+        If person IsNot Nothing Then _presenter.Validate(person.cClinicStaffList.FirstOrDefault(), Nothing)
     End Sub
 
     ''' <summary>

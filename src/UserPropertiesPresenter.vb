@@ -237,7 +237,7 @@ Public Class UserPropertiesPresenter
             End If
 
             _clinicCount = _userListEntity.cStaffPersonList.Item(0).cClinicStaffList.Count
-            _clinicStfpList = _userListEntity.cStaffPersonList.Item(0).cClinicStaffList
+            _clinicStfpList = New ClientList(Of cClinicStaff)(_userListEntity.cStaffPersonList.Item(0).cClinicStaffList)
 
             For Each clnStfp As cClinicStaff In _userListEntity.cStaffPersonList.Item(0).cClinicStaffList
 

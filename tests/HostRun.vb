@@ -44,6 +44,33 @@ Public Class HostRun
         Return tree.Nodes.Find(key, True).Single().Tag Is Nothing
     End Function
 
+    ''' <summary>Opens the user's properties from Search Users, as a user does with the User ID link.</summary>
+    Public Function OpenUser(userID As String) As SystemWide.SearchUsers.NewUserorSearchResults
+        Dim search As SystemWide.SearchUsers.SearchUsers = View(Of SystemWide.SearchUsers.SearchUsers)()
+        search.txtUserID.Text = userID
+        search.btnSearch.PerformClick()
+        search.grdSearchResults.CurrentCell = search.grdSearchResults(0, 0)
+        Raise(search.grdSearchResults, "OnCellClick", New DataGridViewCellEventArgs(0, 0))
+        Return View(Of SystemWide.SearchUsers.NewUserorSearchResults)()
+    End Function
+
+    ''' <summary>Types into the view's boxes: each edit is handed to the bound record as focus leaves.</summary>
+    Public Shared Sub Edit(view As Form, ParamArray edits As Tuple(Of Control, Object)())
+        For Each edit As Tuple(Of Control, Object) In edits
+            If TypeOf edit.Item1 Is ComboBox Then CType(edit.Item1, ComboBox).SelectedValue = edit.Item2 Else edit.Item1.Text = CStr(edit.Item2)
+            For Each binding As Binding In edit.Item1.DataBindings
+                binding.WriteValue()
+            Next
+        Next
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Clicks the host's Save task.</summary>
+    Public Sub Save()
+        Shell.Controls.OfType(Of ToolStrip)().Single(Function(strip) TypeOf strip IsNot StatusStrip).Items(0).PerformClick()
+        Application.DoEvents()
+    End Sub
+
     Public Function Staff(userID As String) As Services.SystemAdministration.BusinessObjects.StaffPerson
         Return Data.Staff.Single(Function(person) person.UserID = userID)
     End Function

@@ -15,6 +15,45 @@ Namespace TALMEBEX.Infrastructure.Interface.BusinessEntities
             End If
         End Sub
 
+        ''' <summary>
+        ''' A change to a property of an item, made through its property descriptor as bound
+        ''' controls make it, is told as ItemChanged.
+        ''' </summary>
+        Protected Overrides Sub InsertItem(index As Integer, item As T)
+            MyBase.InsertItem(index, item)
+            Watch(item, True)
+        End Sub
+
+        Protected Overrides Sub SetItem(index As Integer, item As T)
+            Watch(Me(index), False)
+            MyBase.SetItem(index, item)
+            Watch(item, True)
+        End Sub
+
+        Protected Overrides Sub RemoveItem(index As Integer)
+            Watch(Me(index), False)
+            MyBase.RemoveItem(index)
+        End Sub
+
+        Protected Overrides Sub ClearItems()
+            For Each item As T In Me
+                Watch(item, False)
+            Next
+            MyBase.ClearItems()
+        End Sub
+
+        Private Sub Watch(item As T, watching As Boolean)
+            If item Is Nothing Then Return
+            For Each prop As PropertyDescriptor In TypeDescriptor.GetProperties(item)
+                If watching Then prop.AddValueChanged(item, AddressOf ItemValueChanged) Else prop.RemoveValueChanged(item, AddressOf ItemValueChanged)
+            Next
+        End Sub
+
+        Private Sub ItemValueChanged(sender As Object, e As System.EventArgs)
+            Dim index As Integer = IndexOf(CType(sender, T))
+            If index >= 0 AndAlso RaiseListChangedEvents Then OnListChanged(New ListChangedEventArgs(ListChangedType.ItemChanged, index))
+        End Sub
+
         Public Function ToArray() As T()
             Return Enumerable.ToArray(Me)
         End Function
