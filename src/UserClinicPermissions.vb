@@ -180,7 +180,7 @@ Partial Public Class UserClinicPermissions
             ' Presenter entries are indexed by position in cboLocalAgency, so index 0 gives the
             ' clinics of the first agency.
             Me.cboClinic.DataSource = _presenter(0)
-            If _presenter.userLocalAgency(0).cClinicListList.Count > 0 Then
+            If _presenter(0).Count > 0 Then
                 Me.cboClinic.SelectedIndex = 0
             End If
         End If
@@ -306,8 +306,10 @@ Partial Public Class UserClinicPermissions
     Public Sub refreshBindData() Implements IUserClinicPermissions.refreshBindData
         Dim agencyIndex As Integer = Me.cboLocalAgency.SelectedIndex
         Dim clinicIndex As Integer = Me.cboClinic.SelectedIndex
-        Binddata()
-        If agencyIndex > 0 AndAlso agencyIndex < Me.cboLocalAgency.Items.Count Then Me.cboLocalAgency.SelectedIndex = agencyIndex
+        Me.bsUserCliniPermissions.DataSource = _presenter.Data
+        Me.bsUserCliniPermissions.DataMember = "cStaffPersonList"
+        If agencyIndex < 0 Then Return
+        Me.cboClinic.DataSource = _presenter(agencyIndex)
         If clinicIndex >= 0 AndAlso clinicIndex < Me.cboClinic.Items.Count Then Me.cboClinic.SelectedIndex = clinicIndex
         If Me.cboClinic.SelectedValue IsNot Nothing Then BindChkLstBox(Me.cboClinic.SelectedValue.ToString)
     End Sub
