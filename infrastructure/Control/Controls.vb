@@ -110,6 +110,17 @@ Namespace TALMEBEX.Infrastructure.Control
             End Set
         End Property
 
+        ''' <summary>
+        ''' The bound value is read again once the list is there: Mono reads it only when the
+        ''' binding is made, and the list comes later.
+        ''' </summary>
+        Protected Overrides Sub OnDataSourceChanged(e As System.EventArgs)
+            MyBase.OnDataSourceChanged(e)
+            For Each binding As Binding In DataBindings
+                If binding.IsBinding Then binding.ReadValue()
+            Next
+        End Sub
+
         Protected Overrides Sub OnEnter(e As System.EventArgs)
             _chosenValue = SelectedValue
             MyBase.OnEnter(e)
