@@ -9,8 +9,11 @@ Public Class UserPropertiesTests
     <Fact>
     Public Sub ANewUserIsSavedOnceItsRequiredFieldsAreFilled()
         Using run As New HostRun
+            run.OpenUser("bsmith")
             run.Shell.Navigate("New User")
             Dim view As NewUserorSearchResults = run.View(Of NewUserorSearchResults)()
+            Assert.Equal("", view.txtUserID.Text)
+            Assert.False(view.btnSendEmail.Enabled)
             Assert.Equal({"", "Director", "Nutritionist", "Clerk", "Aide (retired title)"}, view.cboJobTitle.Items.Cast(Of Object)().Select(Function(i) view.cboJobTitle.GetItemText(i)))
             Assert.Equal(3, view.treOrganizationClinics.Nodes.Count)
             Dim shown As List(Of String) = HostRun.Answering(AddressOf run.Save)
@@ -21,6 +24,7 @@ Public Class UserPropertiesTests
             Assert.Empty(HostRun.Answering(AddressOf run.Save))
             Dim saved = run.Staff("fgreen")
             Assert.Equal({"Fay", "Green", "Active", "NUT"}, {saved.FirstName, saved.LastName, saved.Status, saved.JobTitleCd})
+            Assert.True(view.btnSendEmail.Enabled)
         End Using
     End Sub
 
@@ -180,6 +184,19 @@ Public Class UserPropertiesTests
             run.OpenUser("bsmith")
             run.Shell.Navigate("User Clinic Permissions")
             Assert.Equal("bsmith", run.View(Of UserClinicPermissions)().lblUserIDData.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTheWindowWithUnsavedChangesAsksToo()
+        Using run As New HostRun
+            Dim view As NewUserorSearchResults = run.OpenUser("bsmith")
+            HostRun.Edit(view, E(view.txtFirstName, "Robert"))
+            Assert.Equal({run.Data.Messages(9041)}, HostRun.Answering(AddressOf run.Shell.Close, DialogResult.Cancel))
+            Assert.True(run.Shell.Visible)
+            HostRun.Answering(AddressOf run.Shell.Close, DialogResult.Yes)
+            Assert.False(run.Shell.Visible)
+            Assert.Equal("Robert", run.Staff("bsmith").FirstName)
         End Using
     End Sub
 End Class

@@ -26,13 +26,21 @@ Namespace TALMEBEX.LoginController.Services
 End Namespace
 
 Namespace TALMEBEX.StandIns
+    ''' <summary>A stand-in working on the shared data.</summary>
+    Public MustInherit Class StandInService
+        Protected ReadOnly _data As StandInData
+
+        Protected Sub New(data As StandInData)
+            _data = data
+        End Sub
+    End Class
+
     Public Class SecurityService
+        Inherits StandInService
         Implements SecurityController.Interface.Services.ISecurityService
 
-        Private ReadOnly _data As StandInData
-
         Public Sub New(data As StandInData)
-            _data = data
+            MyBase.New(data)
         End Sub
 
         ''' <summary>A unit the data does not name can be neither opened nor edited.</summary>
@@ -50,12 +58,11 @@ Namespace TALMEBEX.StandIns
     End Class
 
     Public Class ErrorMessageService
+        Inherits StandInService
         Implements ErrorMessageController.Interface.Services.IErrorMessageService
 
-        Private ReadOnly _data As StandInData
-
         Public Sub New(data As StandInData)
-            _data = data
+            MyBase.New(data)
         End Sub
 
         Public Function GetErrorMessage(number As Integer) As ErrorMessageController.Interface.BusinessEntities.cErrorMessage Implements ErrorMessageController.Interface.Services.IErrorMessageService.GetErrorMessage
@@ -66,12 +73,11 @@ Namespace TALMEBEX.StandIns
     End Class
 
     Public Class CodeService
+        Inherits StandInService
         Implements CodeController.Interface.Services.ICodeService
 
-        Private ReadOnly _data As StandInData
-
         Public Sub New(data As StandInData)
-            _data = data
+            MyBase.New(data)
         End Sub
 
         Public Function GetCodeList(codeType As Integer, Optional addBlank As Boolean = False, Optional activeOnly As Boolean = False) As CodeController.Interface.BusinessEntities.cCodeType Implements CodeController.Interface.Services.ICodeService.GetCodeList
@@ -86,13 +92,13 @@ Namespace TALMEBEX.StandIns
 
     ''' <summary>Local agencies and clinics; the same agency is always the same object.</summary>
     Public Class LocalAgencyService
+        Inherits StandInService
         Implements LAClinicCountiesController.Interface.Services.ILocalAgencyService
 
-        Private ReadOnly _data As StandInData
         Private ReadOnly _active As New List(Of cLocalAgency)
 
         Public Sub New(data As StandInData)
-            _data = data
+            MyBase.New(data)
             For Each agency As cLocalAgency In data.Agencies
                 _active.Add(New cLocalAgency With {.ID = agency.ID, .FFLocalAgencyID = agency.FFLocalAgencyID, .Name = agency.Name,
                     .cClinicListList = New ClientList(Of cClinicList)(agency.cClinicListList.Where(Function(clinic) clinic.Status <> "D"))})
@@ -135,12 +141,11 @@ Namespace TALMEBEX.StandIns
     End Class
 
     Public Class SystemParameterService
+        Inherits StandInService
         Implements SystemParameterController.Interface.Services.ISystemParameterService
 
-        Private ReadOnly _data As StandInData
-
         Public Sub New(data As StandInData)
-            _data = data
+            MyBase.New(data)
         End Sub
 
         Public Function GetSystemParameter(name As String) As SystemParameterController.Interface.BusinessEntities.cSystemParameter Implements SystemParameterController.Interface.Services.ISystemParameterService.GetSystemParameter
@@ -151,12 +156,11 @@ Namespace TALMEBEX.StandIns
     End Class
 
     Public Class UserService
+        Inherits StandInService
         Implements UserController.Interface.Services.IUserService
 
-        Private ReadOnly _data As StandInData
-
         Public Sub New(data As StandInData)
-            _data = data
+            MyBase.New(data)
         End Sub
 
         Private Shared Function ToUser(person As StaffPerson) As UserController.Interface.BusinessEntities.cStaffPerson
