@@ -14,13 +14,13 @@ Namespace TALMEBEX.Infrastructure.Control
     Public Class WICExtender
         Inherits Component
 
-        Private ReadOnly _required As New Dictionary(Of System.Windows.Forms.Control, Boolean)
         Private ReadOnly _types As New Dictionary(Of System.Windows.Forms.Control, AcceptedType)
         Private ReadOnly _canBeNegative As New Dictionary(Of System.Windows.Forms.Control, Boolean)
         Private ReadOnly _integerLength As New Dictionary(Of System.Windows.Forms.Control, Byte)
 
+        ''' <summary>A required field's label is drawn bold.</summary>
         Public Sub SetRequired(control As System.Windows.Forms.Control, value As Boolean)
-            _required(control) = value
+            If value Then control.Font = New Font(control.Font, FontStyle.Bold)
         End Sub
 
         Public Sub SetCanBeNegative(control As System.Windows.Forms.Control, value As Boolean)
@@ -61,7 +61,6 @@ Namespace TALMEBEX.Infrastructure.Control
                 RemoveHandler control.KeyPress, AddressOf LimitKeys
             Next
             _types.Clear()
-            _required.Clear()
             _canBeNegative.Clear()
             _integerLength.Clear()
         End Sub

@@ -4,7 +4,6 @@ Namespace TALMEBEX.Infrastructure.Interface.Services
         Sub RegisterEntityTranslator(translator As IEntityTranslator)
         ''' <summary>Arrays translate element by element; Nothing stays Nothing.</summary>
         Function Translate(Of T)(source As Object) As T
-        Function Translate(targetType As Type, source As Object) As Object
     End Interface
 
     Public Interface IEntityTranslator
@@ -47,7 +46,7 @@ Namespace TALMEBEX.Infrastructure.Library.EntityTranslators
             Return CType(Translate(GetType(T), source), T)
         End Function
 
-        Public Function Translate(targetType As Type, source As Object) As Object Implements [Interface].Services.IEntityTranslatorService.Translate
+        Public Function Translate(targetType As Type, source As Object) As Object
             If source Is Nothing Then Return Nothing
             If targetType.IsArray AndAlso TypeOf source Is Array Then
                 Dim items As Array = CType(source, Array)

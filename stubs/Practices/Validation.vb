@@ -13,12 +13,6 @@ Namespace Microsoft.Practices.EnterpriseLibrary.Validation
 
     Public Class ValidationResults
         Inherits List(Of ValidationResult)
-
-        Public ReadOnly Property IsValid As Boolean
-            Get
-                Return Count = 0
-            End Get
-        End Property
     End Class
 
     Public NotInheritable Class Validation

@@ -136,10 +136,6 @@ Namespace Microsoft.Practices.CompositeUI
             Return item
         End Function
 
-        Public Function Contains(item As Object) As Boolean
-            Return _items.Contains(item)
-        End Function
-
         Public Sub Remove(item As Object)
             _items.Remove(item)
             _owner.Broker.Leave(item)
