@@ -84,7 +84,7 @@ Namespace TALMEBEX.Shell
             Controls.Add(statusLine)
             AddHandler _saveTask.Click, Sub() _save?.Invoke()
             AddHandler _navigation.BeforeSelect, Sub(sender, e) e.Cancel = Not _switching AndAlso Not NodeOn(e.Node)
-            AddHandler _navigation.AfterSelect, Sub(sender, e) If Not _switching Then Navigate(e.Node.Name)
+            AddHandler _navigation.AfterSelect, Sub(sender, e) If Not _switching AndAlso e.Node.Nodes.Count = 0 Then Navigate(e.Node.Name)
         End Sub
 
         Private Shared Function NodeOn(node As TreeNode) As Boolean
