@@ -84,7 +84,7 @@ Namespace TALMEBEX.Shell
             Controls.Add(statusLine)
             AddHandler _saveTask.Click, Sub() _save?.Invoke()
             AddHandler _navigation.BeforeSelect, Sub(sender, e) e.Cancel = Not _switching AndAlso Not NodeOn(e.Node)
-            AddHandler _navigation.AfterSelect, Sub(sender, e) If Not _switching AndAlso e.Node.Nodes.Count = 0 Then Navigate(e.Node.Name)
+            AddHandler _navigation.AfterSelect, Sub(sender, e) If Not _switching AndAlso e.Node.Nodes.Count = 0 AndAlso Not Navigate(e.Node.Name) Then SelectNodeOf(Workspace.Controls.OfType(Of Form)().FirstOrDefault())
         End Sub
 
         Private Shared Function NodeOn(node As TreeNode) As Boolean
@@ -128,8 +128,14 @@ Namespace TALMEBEX.Shell
             form.Dock = DockStyle.Fill
             Workspace.Controls.Add(form)
             form.Show()
+            SelectNodeOf(form)
+        End Sub
+
+        ''' <summary>Marks the open view's node without opening it again.</summary>
+        Private Sub SelectNodeOf(view As Form)
+            If view Is Nothing OrElse String.IsNullOrEmpty(view.Text) Then Return
             _switching = True
-            Dim node As TreeNode = _navigation.Nodes.Find(form.Text, True).FirstOrDefault()
+            Dim node As TreeNode = _navigation.Nodes.Find(view.Text, True).FirstOrDefault()
             If node IsNot Nothing Then _navigation.SelectedNode = node
             _switching = False
         End Sub
