@@ -16,8 +16,16 @@ Namespace TALMEBEX.Services.SystemAdministration.BusinessObjects
         Public Property isChanged As Boolean
     End Class
 
-    Public Class StaffPerson
+    Public MustInherit Class StampedServiceEntity
         Inherits ServiceEntity
+        Public Property InsertStfpID As Guid
+        Public Property InsertDt As Date
+        Public Property ModifyStfpID As Guid
+        Public Property ModifyDt As Date
+    End Class
+
+    Public Class StaffPerson
+        Inherits StampedServiceEntity
         Public Property ID As Guid
         Public Property UserID As String
         Public Property FirstName As String
@@ -38,10 +46,6 @@ Namespace TALMEBEX.Services.SystemAdministration.BusinessObjects
         Public Property PWResetIn As Boolean
         Public Property LastPWChgDt As Date?
         Public Property Status As String
-        Public Property InsertStfpID As Guid
-        Public Property InsertDt As Date
-        Public Property ModifyStfpID As Guid
-        Public Property ModifyDt As Date
         Public Property CacheNr As Byte
         Public Property UpdateStfpId As Guid?
         Public Property UpdateDt As DateTimeOffset?
@@ -65,15 +69,11 @@ Namespace TALMEBEX.Services.SystemAdministration.BusinessObjects
     End Class
 
     Public Class ClinicStaffRole
-        Inherits ServiceEntity
+        Inherits StampedServiceEntity
         Public Property ID As Guid
         Public Property ClnStfp_ID As Guid
         Public Property Role_ID As Guid
         Public Property Status As String
-        Public Property InsertStfpID As Guid
-        Public Property InsertDt As Date
-        Public Property ModifyStfpID As Guid
-        Public Property ModifyDt As Date
     End Class
 
     Public Class UserClinics
@@ -89,7 +89,7 @@ Namespace TALMEBEX.Services.SystemAdministration.BusinessObjects
     End Class
 
     Public Class BFPC
-        Inherits ServiceEntity
+        Inherits StampedServiceEntity
         Public Property ID As Guid
         Public Property Stfp_ID As Guid
         Public Property RecordedDt As Date
@@ -105,24 +105,16 @@ Namespace TALMEBEX.Services.SystemAdministration.BusinessObjects
         Public Property City As String
         Public Property ZipCode As String
         Public Property Notes As String
-        Public Property InsertStfpID As Guid
-        Public Property InsertDt As Date
-        Public Property ModifyStfpID As Guid
-        Public Property ModifyDt As Date
         Public Property BFPCDetailList As BFPCDetail()
         Public Property BFPCDetailDeletedList As BFPCDetail()
     End Class
 
     Public Class BFPCDetail
-        Inherits ServiceEntity
+        Inherits StampedServiceEntity
         Public Property ID As Guid
         Public Property BFPeerCounselor_ID As Guid
         Public Property EffectiveDt As Date?
         Public Property DeactivationDt As Date?
-        Public Property InsertStfpID As Guid
-        Public Property InsertDt As Date
-        Public Property ModifyStfpID As Guid
-        Public Property ModifyDt As Date
     End Class
 
     Public Class AvailableRole

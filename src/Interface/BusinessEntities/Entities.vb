@@ -1,6 +1,20 @@
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 
 Namespace [Interface].BusinessEntities
+    ''' <summary>The insert and modify stamps a row carries, with their local and display forms.</summary>
+    Public MustInherit Class cStampedEntity
+        Inherits BaseEntity
+        Public Property InsertStfpID As Guid
+        Public Property InsertDt As Date
+        Public Property LocalInsertDt As Date
+        Public Property ModifyStfpID As Guid
+        Public Property ModifiedUserName As String
+        Public Property ModifyDt As Date
+        Public Property ModifiedDate As String
+        Public Property LocalModifiedDt As Date
+        Public Property LocalModifiedDate As String
+    End Class
+
     ''' <summary>A clinic assigned to a user, with the user's roles there.</summary>
     Public Class cClinicStaff
         Inherits BaseEntity
@@ -15,20 +29,11 @@ Namespace [Interface].BusinessEntities
     End Class
 
     Public Class cClinicStaffRole
-        Inherits BaseEntity
+        Inherits cStampedEntity
         Public Property ID As Guid
         Public Property ClnStfp_ID As Guid
         Public Property Role_ID As Guid
         Public Property Status As String
-        Public Property InsertStfpID As Guid
-        Public Property InsertDt As Date
-        Public Property LocalInsertDt As Date
-        Public Property ModifyStfpID As Guid
-        Public Property ModifiedUserName As String
-        Public Property ModifyDt As Date
-        Public Property ModifiedDate As String
-        Public Property LocalModifiedDt As Date
-        Public Property LocalModifiedDate As String
     End Class
 
     Public Class cUserClinics
@@ -49,7 +54,7 @@ Namespace [Interface].BusinessEntities
 
     ''' <summary>The user's breastfeeding peer counselor record.</summary>
     Public Class cBFPC
-        Inherits BaseEntity
+        Inherits cStampedEntity
         Public Property ID As Guid
         Public Property Stfp_ID As Guid
         Public Property RecordedDt As Date
@@ -67,22 +72,13 @@ Namespace [Interface].BusinessEntities
         Public Property City As String
         Public Property ZipCode As String
         Public Property Notes As String
-        Public Property InsertStfpID As Guid
-        Public Property InsertDt As Date
-        Public Property LocalInsertDt As Date
-        Public Property ModifyStfpID As Guid
-        Public Property ModifiedUserName As String
-        Public Property ModifyDt As Date
-        Public Property ModifiedDate As String
-        Public Property LocalModifiedDt As Date
-        Public Property LocalModifiedDate As String
         Public Property cBFPCDetailList As New ClientList(Of cBFPCDetail)
         Public Property cBFPCDetailDeletedList As New ClientList(Of cBFPCDetail)
     End Class
 
     ''' <summary>One period as peer counselor: active while it has no deactivation date.</summary>
     Public Class cBFPCDetail
-        Inherits BaseEntity
+        Inherits cStampedEntity
         Public Property ID As Guid
         Public Property BFPeerCounselor_ID As Guid
         Public Property EffectiveDt As Date?
@@ -91,15 +87,6 @@ Namespace [Interface].BusinessEntities
         Public Property DeactivationDt As Date?
         Public Property DeactivationDtAsSaved As Date?
         Public Property DeactivationDtDate As Date?
-        Public Property InsertStfpID As Guid
-        Public Property InsertDt As Date
-        Public Property LocalInsertDt As Date
-        Public Property ModifyStfpID As Guid
-        Public Property ModifiedUserName As String
-        Public Property ModifyDt As Date
-        Public Property ModifiedDate As String
-        Public Property LocalModifiedDt As Date
-        Public Property LocalModifiedDate As String
     End Class
 
     Public Class cAvailableRole

@@ -4,7 +4,7 @@ Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 Namespace [Interface].BusinessEntities
     ''' <summary>A user as User Properties and User Clinic Permissions edit it.</summary>
     Public Class cStaffPerson
-        Inherits BaseEntity
+        Inherits cStampedEntity
 
         ''' <summary>The error message that names a required field.</summary>
         Public Const RequiredMessageNr As Integer = 9001
@@ -46,15 +46,6 @@ Namespace [Interface].BusinessEntities
         Public Property LastPWChgDtAsSaved As Date?
         Public Property LastPWChgDtDate As Date?
         Public Property Status As String
-        Public Property InsertStfpID As Guid
-        Public Property InsertDt As Date
-        Public Property LocalInsertDt As Date
-        Public Property ModifyStfpID As Guid
-        Public Property ModifiedUserName As String
-        Public Property ModifyDt As Date
-        Public Property ModifiedDate As String
-        Public Property LocalModifiedDt As Date
-        Public Property LocalModifiedDate As String
         Public Property CacheNr As Byte
         Public Property UpdateStfpId As Guid?
         Public Property UpdateDt As DateTimeOffset?
