@@ -6,14 +6,14 @@ Imports TALMEBEX.Services.SystemAdministration.BusinessObjects
 
 Namespace TALMEBEX.StandIns
     Public Class SystemAdminProxyService
+        Inherits StandInService
         Implements Global.TALMEBEX.SystemAdminProxyService.ISystemAdminProxyService
 
-        Private ReadOnly _data As StandInData
         Private ReadOnly _pickupFolder As String
 
         ''' <param name="pickupFolder">Where sent e-mails are written, one .eml file each.</param>
         Public Sub New(data As StandInData, pickupFolder As String)
-            _data = data
+            MyBase.New(data)
             _pickupFolder = pickupFolder
         End Sub
 
