@@ -195,6 +195,7 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
         chkPasswordLocked.Enabled = Not value
         btnResetPassword.Enabled = Not value
         treOrganizationClinics.ReadOnly = value
+        chkSelectAll.Enabled = Not value
         ' A user not yet saved gets no account e-mail.
         btnSendEmail.Enabled = Not value AndAlso CurrentMessage IsNot Nothing AndAlso Not CurrentMessage.isNew
     End Sub
@@ -293,6 +294,19 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
         ' e.First must be a GUID string, or New Guid throws.
         Dim guClnId As Guid = New Guid(e.First)
         AssignClincs(guClnId, False)
+    End Sub
+    ''' <summary>
+    ''' Checking Select All assigns the user every clinic the tree shows and unchecking takes them
+    ''' off, as checking each agency node does.
+    ''' </summary>
+    Private Sub chkSelectAll_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSelectAll.CheckedChanged
+        For Each agency As TreeNode In treOrganizationClinics.Nodes
+            agency.Checked = chkSelectAll.Checked
+            For Each clinic As TreeNode In agency.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Checked <> chkSelectAll.Checked)
+                clinic.Checked = chkSelectAll.Checked
+                AssignClincs(New Guid(clinic.Name), False)
+            Next
+        Next
     End Sub
     ''' <summary>
     ''' Any mouse or key input on the tree clears _readOnly, which starts as True.

@@ -29,6 +29,20 @@ Public Class UserPropertiesTests
     End Sub
 
     <Fact>
+    Public Sub ARetiredJobTitleIsRefusedAndTheListGoesBackToNoChoice()
+        Using run As New HostRun
+            run.Shell.Navigate("New User")
+            Dim view As NewUserorSearchResults = run.View(Of NewUserorSearchResults)()
+            view.cboJobTitle.SelectedIndex = 4
+            HostRun.Raise(view.cboJobTitle, "OnSelectionChangeCommitted", EventArgs.Empty)
+            Assert.Null(view.cboJobTitle.SelectedValue)
+            Dim leaving As New ComponentModel.CancelEventArgs
+            HostRun.Raise(view.cboJobTitle, "OnValidating", leaving)
+            Assert.False(leaving.Cancel)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AUserIDThatAnotherUserHoldsIsRefused()
         Using run As New HostRun
             Dim view As NewUserorSearchResults = run.OpenUser("ewhite")
@@ -49,6 +63,7 @@ Public Class UserPropertiesTests
             run.Save()
             Assert.Equal("robert.smith@example.org", run.Staff("bsmith").EmailAddress)
             Assert.Equal("Jane Admin", view.Controls("lblModifiedUser").Text)
+            Assert.Equal({"CLK", "FT"}, {view.cboJobTitle.SelectedValue, view.cboStaffType.SelectedValue})
             Assert.StartsWith(Date.Now.ToString("MM/dd/yyyy"), view.Controls("lblmodifiedDate").Text)
         End Using
     End Sub
@@ -80,6 +95,20 @@ Public Class UserPropertiesTests
             Assert.Equal({"c201", "c102"}.Select(AddressOf TALMEBEX.StandIns.StandInData.KeyID), ClinicsOf(run, "bsmith"))
             Assert.Equal(1, run.Staff("bsmith").CacheNr)
             Assert.Equal({"102 - Harbor", "201 - Riverside"}, checkedNodes())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SelectAllAssignsEveryClinicTheTreeShowsAndUncheckingTakesThemOff()
+        Using run As New HostRun
+            Dim view As NewUserorSearchResults = run.OpenUser("bsmith")
+            view.chkSelectAll.Checked = True
+            run.Save()
+            Dim shown As Guid() = view.treOrganizationClinics.Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).Select(Function(n) New Guid(n.Name)).ToArray()
+            Assert.Equal(shown.OrderBy(Function(id) id), ClinicsOf(run, "bsmith").OrderBy(Function(id) id))
+            view.chkSelectAll.Checked = False
+            run.Save()
+            Assert.Empty(ClinicsOf(run, "bsmith"))
         End Using
     End Sub
 

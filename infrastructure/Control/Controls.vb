@@ -71,6 +71,9 @@ Namespace TALMEBEX.Infrastructure.Control
 
         Public Sub New(propertyName As String, dataSource As Object, dataMember As String, formattingEnabled As Boolean)
             MyBase.New(propertyName, dataSource, dataMember, formattingEnabled)
+            ' An empty control writes Nothing, as under .NET: Mono writes DBNull, which a String
+            ' property refuses, so focus could not leave a list that holds no choice.
+            DataSourceNullValue = Nothing
         End Sub
     End Class
 
@@ -95,7 +98,9 @@ Namespace TALMEBEX.Infrastructure.Control
             End Get
             Set(value As Object)
                 _myList = value
-                If value IsNot Nothing Then DataSource = value
+                If value Is Nothing Then Return
+                ' The same BindingSource given again holds a new list yet raises no DataSourceChanged.
+                If value Is DataSource Then ReadBoundValues() Else DataSource = value
             End Set
         End Property
 
@@ -115,6 +120,10 @@ Namespace TALMEBEX.Infrastructure.Control
         ''' </summary>
         Protected Overrides Sub OnDataSourceChanged(e As System.EventArgs)
             MyBase.OnDataSourceChanged(e)
+            ReadBoundValues()
+        End Sub
+
+        Private Sub ReadBoundValues()
             For Each binding As Binding In DataBindings
                 If binding.IsBinding Then binding.ReadValue()
             Next
@@ -128,7 +137,8 @@ Namespace TALMEBEX.Infrastructure.Control
         Protected Overrides Sub OnSelectionChangeCommitted(e As System.EventArgs)
             If MyActiveList IsNot Nothing AndAlso SelectedItem IsNot Nothing AndAlso
                Not MyActiveList.Cast(Of Object)().Any(Function(item) Object.Equals(FilterItemOnProperty(item, ValueMember), SelectedValue)) Then
-                SelectedValue = _chosenValue
+                ' With no earlier choice the list goes back to none: Mono refuses a null SelectedValue.
+                If _chosenValue Is Nothing Then SelectedIndex = -1 Else SelectedValue = _chosenValue
                 Return
             End If
             _chosenValue = SelectedValue

@@ -14,6 +14,8 @@ Namespace TALMEBEX.Infrastructure.Layout
         Protected Friend WithEvents lblModifiedUser As Label
 
         Public Sub New()
+            ' The labels sit at the bottom of this size; a view whose designer sets none keeps it.
+            ClientSize = New Size(800, 500)
             txtFocus = New TextBox With {.Name = "txtFocus", .Location = New Point(0, 0), .Size = New Size(1, 1), .TabStop = False}
             lblmodifiedDate = New Label With {.Name = "lblmodifiedDate", .AutoSize = True, .Anchor = AnchorStyles.Bottom Or AnchorStyles.Left, .Location = New Point(10, 478)}
             lblModifiedUser = New Label With {.Name = "lblModifiedUser", .AutoSize = True, .Anchor = AnchorStyles.Bottom Or AnchorStyles.Left, .Location = New Point(200, 478)}
