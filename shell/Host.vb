@@ -131,12 +131,13 @@ Namespace TALMEBEX.Shell
             SelectNodeOf(form)
         End Sub
 
-        ''' <summary>Marks the open view's node without opening it again.</summary>
+        ''' <summary>
+        ''' Marks the open view's node, or none when the view names none, without opening it again:
+        ''' a click on any other node then opens that view.
+        ''' </summary>
         Private Sub SelectNodeOf(view As Form)
-            If view Is Nothing OrElse String.IsNullOrEmpty(view.Text) Then Return
             _switching = True
-            Dim node As TreeNode = _navigation.Nodes.Find(view.Text, True).FirstOrDefault()
-            If node IsNot Nothing Then _navigation.SelectedNode = node
+            _navigation.SelectedNode = If(view Is Nothing OrElse String.IsNullOrEmpty(view.Text), Nothing, _navigation.Nodes.Find(view.Text, True).FirstOrDefault())
             _switching = False
         End Sub
 

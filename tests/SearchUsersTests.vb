@@ -19,6 +19,8 @@ Public Class SearchUsersTests
             Search(view, lastName:="sm")
             Dim row As DataGridViewRow = view.grdSearchResults.Rows.Cast(Of DataGridViewRow)().Single()
             Assert.Equal({"bsmith", "Bob R Smith", "Yes", "1,2", "Active"}, row.Cells.Cast(Of DataGridViewCell)().Take(5).Select(Function(cell) CStr(cell.FormattedValue)).ToArray())
+            ' Status fills what the 790 wide grid leaves: less row headers 21, columns 690, borders 2.
+            Assert.Equal(77, view.grdSearchResults.Columns("Status").Width)
             Assert.Empty(run.Messages())
         End Using
     End Sub

@@ -280,6 +280,16 @@ Namespace TALMEBEX.Infrastructure.Control
             DataSource = source
         End Sub
 
+        ''' <summary>
+        ''' Mono sizes a Fill column only on layout, and hiding a column only repaints: a grid whose
+        ''' designer hides columns after the Fill column is set keeps the width left while all were
+        ''' shown. It is laid out again once it is made.
+        ''' </summary>
+        Protected Overrides Sub OnHandleCreated(e As System.EventArgs)
+            MyBase.OnHandleCreated(e)
+            PerformLayout()
+        End Sub
+
         ''' <summary>The product's plain grid look: no row resizing or column reordering.</summary>
         Public Sub SetGridStyle()
             BorderStyle = BorderStyle.FixedSingle
