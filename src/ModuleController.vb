@@ -33,6 +33,8 @@ Public Class ModuleController
             Case Else
                 Return
         End Select
+        ' NewUserorSearchResults serves two views and names neither: it takes the name it is shown as.
+        If TypeOf view Is NewUserorSearchResults Then CType(view, NewUserorSearchResults).HeaderText = e.Data
         _workItem.Services.Get(Of IShell)(True).Show(view)
     End Sub
 
