@@ -164,7 +164,8 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
                 treOrganizationClinics.BindData(_presenter.Data.cStaffPersonList(0).cClinicStaffList, "Cln_ID", 0)
             End If
         Catch ex As Exception
-
+            ' The tree may be empty or only partly checked: the user is told.
+            MessageBox.Show(ex.Message, "Clinic Assignments", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 #Region "bindsourceevents"

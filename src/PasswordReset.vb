@@ -68,10 +68,11 @@ Public Class PasswordReset
             End If
         End If
 
-        ' Generate a random number of characters to base the password on. 
-        wk_passwdlength = NextSecureNumber(_minLength, _maxLength + 1)
         wk_IsValid = False
         While wk_IsValid = False
+            ' Generate a random number of characters to base the password on, again at each
+            ' try, as a length below the minimum counts can never pass.
+            wk_passwdlength = NextSecureNumber(_minLength, _maxLength + 1)
             wk_passwd = GeneratePassword(wk_passwdlength)
             wk_IsValid = ValidatePassword(wk_passwd)
             If wk_IsValid = True Then

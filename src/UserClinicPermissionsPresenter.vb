@@ -215,7 +215,7 @@ Public Class UserClinicPermissionsPresenter
     Private Sub GetModifiedUserName()
 
         Dim _userService As IUserService
-        If _userPermissionListEntity.cStaffPersonList.Count > 0 Then
+        If _userPermissionListEntity IsNot Nothing AndAlso _userPermissionListEntity.cStaffPersonList.Count > 0 Then
             _userService = WorkItem.Services.Get(Of IUserService)()
             Dim _modifyuserEntity As TALMEBEX.UserController.Interface.BusinessEntities.cStaffPerson = Nothing
             Dim _tmpStfpid As Guid = Guid.Empty
@@ -243,7 +243,7 @@ Public Class UserClinicPermissionsPresenter
             Else
                 ' MinValue when there is no update date, so any clinic insert date counts as
                 ' later.
-                _userPermissionListEntity.cStaffPersonList(0).LastModifyDt = Date.MinValue
+                _userPermissionListEntity.cStaffPersonList(0).LastModifyDt = DateTimeOffset.MinValue
             End If
 
 
@@ -387,7 +387,7 @@ Public Class UserClinicPermissionsPresenter
             Dim _enterpriseID As cStaffPerson = View.currentEntity
 
             Dim _CheckToSave As Boolean
-            _CheckToSave = _userPermissionListEntity.CheckIfSaveNeeded()
+            _CheckToSave = _userPermissionListEntity IsNot Nothing AndAlso _userPermissionListEntity.CheckIfSaveNeeded()
             If _CheckToSave Then
                 Try
                     RaiseEvent ShowStatusMessage(Me, New EventArgs(Of String)("Saving User ....."))

@@ -100,6 +100,19 @@ Public Class HostRun
         Return shown
     End Function
 
+    ''' <summary>Runs the step with the named time zone as the local one.</summary>
+    Public Shared Sub InTimeZone(zone As String, stepToRun As Action)
+        Dim before As String = Environment.GetEnvironmentVariable("TZ")
+        Environment.SetEnvironmentVariable("TZ", zone)
+        TimeZoneInfo.ClearCachedData()
+        Try
+            stepToRun()
+        Finally
+            Environment.SetEnvironmentVariable("TZ", before)
+            TimeZoneInfo.ClearCachedData()
+        End Try
+    End Sub
+
     ''' <summary>Calls a control's protected On... method, as the control does when the user acts.</summary>
     Public Shared Sub Raise(control As Object, method As String, e As EventArgs)
         control.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(control, {e})

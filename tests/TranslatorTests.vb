@@ -49,6 +49,24 @@ Public Class TranslatorTests
     End Sub
 
     <Fact>
+    Public Sub TheDateFieldsTakeTheDayOfTheLocalTimeShown()
+        ' 02:00 UTC on 2 March is 21:00 on 1 March in New York.
+        Dim early As New Date(2025, 3, 2, 2, 0, 0, DateTimeKind.Utc)
+        Dim saved As New StaffPerson With {.ID = Guid.NewGuid(), .PWExpirationDt = early, .LastLogonDt = early, .LastPWChgDt = early, .UpdateDt = early,
+            .UserClinicsList = {New UserClinics With {.StatusEffectiveDt = early, .StatusEndDt = early}},
+            .BFPCList = {New BFPC With {.RecordedDt = early, .BFPCDetailList = {New BFPCDetail With {.EffectiveDt = early, .DeactivationDt = early}}}}}
+        HostRun.InTimeZone("America/New_York",
+            Sub()
+                Dim person As NB.cStaffPerson = Translators().Translate(Of NB.cUserDatasetEntity)(New UserDatasetEntity With {.StaffPersonList = {saved}}).cStaffPersonList.Single()
+                Dim clinic As NB.cUserClinics = person.cUserClinicsList.Single()
+                Dim bfpc As NB.cBFPC = person.cBFPCList.Single()
+                Dim detail As NB.cBFPCDetail = bfpc.cBFPCDetailList.Single()
+                Assert.Equal(Enumerable.Repeat(New Date(2025, 3, 1), 9), {person.PWExpirationDtDate, person.LastLogonDtDate, person.LastPWChgDtDate.Value, person.UpdateDtDate.Value,
+                    clinic.StatusEffectiveDtDate, clinic.StatusEndDtDate.Value, bfpc.RecordedDtDate, detail.EffectiveDtDate.Value, detail.DeactivationDtDate.Value})
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SearchResultsGoToTheScreenAndBack()
         Dim service As IEntityTranslatorService = Translators()
         Dim found As New UserSearchResultsDatasetEntity With {.StaffPersonSearchResultList = {

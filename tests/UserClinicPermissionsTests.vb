@@ -97,6 +97,26 @@ Public Class UserClinicPermissionsTests
     End Sub
 
     <Fact>
+    Public Sub WithNoUserChosenTheViewOpensEmptyAndSavesNothing()
+        Using run As New HostRun
+            run.Shell.Navigate("User Clinic Permissions")
+            Dim view As UserClinicPermissions = run.View(Of UserClinicPermissions)()
+            Assert.Empty(view.cboLocalAgency.Items)
+            run.Save()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AUserNeverUpdatedOpensEastOfUtc()
+        HostRun.InTimeZone("Europe/Berlin",
+            Sub()
+                Using run As New HostRun
+                    Assert.Equal("bsmith", Open(run, "bsmith").lblUserIDData.Text)
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub OnlyClinicsThatHaveNotEndedAreOffered()
         Using run As New HostRun
             Dim view As UserClinicPermissions = Open(run, "ewhite")

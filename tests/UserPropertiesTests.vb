@@ -143,6 +143,34 @@ Public Class UserPropertiesTests
     End Sub
 
     <Fact>
+    Public Sub ResetPasswordDrawsAnotherLengthWhenTheMinimumCountsDoNotFitIt()
+        ' Lengths 1 to 9 with two characters of each kind: seven lengths in nine can never pass.
+        ' The resets run on a thread of their own, so a reset that never ends fails the test.
+        Dim failure As Exception = Nothing
+        Dim resets As New Threading.Thread(
+            Sub()
+                Try
+                    Using run As New HostRun
+                        run.Data.Parameters("System.PasswordNumberofCharacters").PairMin = 1
+                        run.Data.Parameters("System.PasswordNumberofCharacters").PairMax = 9
+                        For Each kind As String In {"Upper", "Lower", "Numeric", "Special"}
+                            run.Data.Parameters("System.PasswordMinimumNumberof" & kind & "Characters").IntegerValue = 2
+                        Next
+                        Dim view As NewUserorSearchResults = run.OpenUser("bsmith")
+                        For attempt As Integer = 1 To 5
+                            Assert.Single(HostRun.Answering(Sub() view.btnResetPassword.PerformClick()))
+                        Next
+                    End Using
+                Catch ex As Exception
+                    failure = ex
+                End Try
+            End Sub) With {.IsBackground = True}
+        resets.Start()
+        Assert.True(resets.Join(TimeSpan.FromMinutes(1)), "Reset Password did not end.")
+        If failure IsNot Nothing Then Throw failure
+    End Sub
+
+    <Fact>
     Public Sub SendEmailSavesFirstAndWritesTheAccountMessage()
         Using run As New HostRun
             Dim view As NewUserorSearchResults = run.OpenUser("bsmith")

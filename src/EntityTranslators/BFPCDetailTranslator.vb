@@ -174,9 +174,9 @@ Namespace EntityTranslators
                 ' be UTC.
                 clientBfpcDetail.EffectiveDt = value.EffectiveDt.Value.ToLocalTime
                 clientBfpcDetail.EffectiveDtAsSaved = value.EffectiveDt
-                ' This is the date part of the UTC value, not the local one. For example, 02:00
-                ' UTC is shown at UTC-5 as 21:00 on the previous day, yet this keeps the UTC day.
-                clientBfpcDetail.EffectiveDtDate = value.EffectiveDt.Value.Date
+                ' The date part of the local value shown. For example, 02:00 UTC is shown at
+                ' UTC-5 as 21:00 on the previous day, and this takes that day.
+                clientBfpcDetail.EffectiveDtDate = clientBfpcDetail.EffectiveDt.Value.Date
 
             Else
                 clientBfpcDetail.EffectiveDt = value.EffectiveDt
@@ -191,7 +191,7 @@ Namespace EntityTranslators
             If value.DeactivationDt IsNot Nothing Then
                 clientBfpcDetail.DeactivationDt = value.DeactivationDt.Value.ToLocalTime
                 clientBfpcDetail.DeactivationDtAsSaved = value.DeactivationDt
-                clientBfpcDetail.DeactivationDtDate = value.DeactivationDt.Value.Date
+                clientBfpcDetail.DeactivationDtDate = clientBfpcDetail.DeactivationDt.Value.Date
 
             Else
                 clientBfpcDetail.DeactivationDt = value.DeactivationDt

@@ -170,9 +170,9 @@ Namespace EntityTranslators
             ' for the unchanged check on the way back.
             clientBfpc.RecordedDt = value.RecordedDt.ToLocalTime
             clientBfpc.RecordedDtAsSaved = value.RecordedDt
-            ' This is the UTC date part. For example, 02:00 UTC shown at UTC-5 falls on the
-            ' previous day, but this keeps the UTC day.
-            clientBfpc.RecordedDtDate = value.RecordedDt.Date
+            ' The date part of the local time shown. For example, 02:00 UTC shown at UTC-5 falls
+            ' on the previous day.
+            clientBfpc.RecordedDtDate = clientBfpc.RecordedDt.Date
             ' Records the local value the screen shows, not the raw service value.
             clientBfpc.OriginalValues.Add("RecordedDt", clientBfpc.RecordedDt)
             clientBfpc.LanguageCd = value.LanguageCd

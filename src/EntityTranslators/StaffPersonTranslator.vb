@@ -238,13 +238,13 @@ Namespace EntityTranslators
                 ' received value in AsSaved.
                 .PWExpirationDt = value.PWExpirationDt.ToLocalTime
                 .PWExpirationDtAsSaved = value.PWExpirationDt
-                .PWExpirationDtDate = value.PWExpirationDt.Date
+                .PWExpirationDtDate = .PWExpirationDt.Date
                 .OriginalValues.Add("PWExpirationDt", .PWExpirationDt)
                 .PWLockedIn = value.PWLockedIn
                 .OriginalValues.Add("PWLockedIn", value.PWLockedIn)
                 .LastLogonDt = value.LastLogonDt.ToLocalTime
                 .LastLogonDtAsSaved = value.LastLogonDt
-                .LastLogonDtDate = value.LastLogonDt.Date
+                .LastLogonDtDate = .LastLogonDt.Date
                 .OriginalValues.Add("LastLogonDt", .LastLogonDt)
                 .LogonAttemptsNr = value.LogonAttemptsNr
                 .OriginalValues.Add("LogonAttemptsNr", value.LogonAttemptsNr)
@@ -259,7 +259,7 @@ Namespace EntityTranslators
                 If value.LastPWChgDt.HasValue Then
                     .LastPWChgDt = value.LastPWChgDt.Value.ToLocalTime
                     .LastPWChgDtAsSaved = value.LastPWChgDt
-                    .LastPWChgDtDate = value.LastPWChgDt.Value.Date
+                    .LastPWChgDtDate = .LastPWChgDt.Value.Date
                 Else
                     .LastPWChgDt = value.LastPWChgDt
                     .LastPWChgDtAsSaved = value.LastPWChgDt
@@ -295,7 +295,7 @@ Namespace EntityTranslators
                 If value.UpdateDt IsNot Nothing Then
                     .UpdateDt = value.UpdateDt.Value.ToLocalTime
                     .UpdateDtAsSaved = value.UpdateDt
-                    .UpdateDtDate = value.UpdateDt.Value.Date
+                    .UpdateDtDate = .UpdateDt.Value.Date
                 Else
                     .UpdateDt = value.UpdateDt
                     .UpdateDtAsSaved = value.UpdateDt

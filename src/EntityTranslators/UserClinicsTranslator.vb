@@ -130,13 +130,13 @@ Namespace EntityTranslators
                 ' received value for the comparison in BusinessToService.
                 .StatusEffectiveDt = value.StatusEffectiveDt.ToLocalTime
                 .StatusEffectiveDtAsSaved = value.StatusEffectiveDt
-                .StatusEffectiveDtDate = value.StatusEffectiveDt.Date
+                .StatusEffectiveDtDate = .StatusEffectiveDt.Date
                 .OriginalValues.Add("StatusEffectiveDt", .StatusEffectiveDt)
                 ' With no end date, all three end-date fields stay Nothing.
                 If value.StatusEndDt IsNot Nothing Then
                     .StatusEndDt = value.StatusEndDt.Value.ToLocalTime
                     .StatusEndDtAsSaved = value.StatusEndDt
-                    .StatusEndDtDate = value.StatusEndDt.Value.Date
+                    .StatusEndDtDate = .StatusEndDt.Value.Date
                 Else
                     .StatusEndDt = value.StatusEndDt
                     .StatusEndDtAsSaved = value.StatusEndDt
