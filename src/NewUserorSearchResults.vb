@@ -70,7 +70,7 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
             treOrganizationClinics.Refresh()
         End If
     End Sub
-    Private ReadOnly Property CurrentMessage() As TALMEBEX.SystemWide.SearchUsers.Interface.BusinessEntities.cStaffPerson Implements IUserProperties.CurrentMessage
+    Private ReadOnly Property currentEntity() As TALMEBEX.SystemWide.SearchUsers.Interface.BusinessEntities.cStaffPerson Implements IUserProperties.currentEntity
 
         Get
 
@@ -198,14 +198,14 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
         treOrganizationClinics.ReadOnly = value
         chkSelectAll.Enabled = Not value
         ' A user not yet saved gets no account e-mail.
-        btnSendEmail.Enabled = Not value AndAlso CurrentMessage IsNot Nothing AndAlso Not CurrentMessage.isNew
+        btnSendEmail.Enabled = Not value AndAlso currentEntity IsNot Nothing AndAlso Not currentEntity.isNew
     End Sub
 
     ''' <summary>
     ''' Takes every clinic off the user, as the deactivation question asks.
     ''' </summary>
     Public Sub userDeactivate() Implements IUserProperties.userDeactivate
-        For Each clinic As cClinicStaff In CurrentMessage.cClinicStaffList.ToArray()
+        For Each clinic As cClinicStaff In currentEntity.cClinicStaffList.ToArray()
             AssignClincs(clinic.Cln_ID, True)
         Next
         treOrganizationClinics.BindData(Nothing, "", 0)
@@ -215,7 +215,7 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
     ''' Drops the unsaved changes: the loaded values come back and so do the clinics as loaded.
     ''' </summary>
     Public Sub removeItem() Implements IUserProperties.removeItem
-        Dim person As cStaffPerson = CurrentMessage
+        Dim person As cStaffPerson = currentEntity
         If person Is Nothing Then Return
         Dim personProperties As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(person)
         For Each original As KeyValuePair(Of String, Object) In person.OriginalValues
@@ -236,7 +236,7 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
     ''' and comes back from there when the clinic is assigned again.
     ''' </summary>
     Private Sub AssignClincs(ByVal clinicID As Guid, ByVal removeOnly As Boolean)
-        Dim person As cStaffPerson = CurrentMessage
+        Dim person As cStaffPerson = currentEntity
         If person Is Nothing Then Return
         Dim assigned As cClinicStaff = person.cClinicStaffList.FirstOrDefault(Function(c) c.Cln_ID = clinicID)
         If assigned IsNot Nothing Then
@@ -276,7 +276,7 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
     ''' the status; otherwise the clinic assignments may be removed.
     ''' </summary>
     Private Sub cboStatus_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboStatus.SelectedValueChanged
-        Dim person As cStaffPerson = CurrentMessage
+        Dim person As cStaffPerson = currentEntity
         If person Is Nothing OrElse Not String.Equals(CStr(cboStatus.SelectedValue), InactiveStatus, StringComparison.OrdinalIgnoreCase) _
             OrElse String.Equals(person.Status, InactiveStatus, StringComparison.OrdinalIgnoreCase) Then Return
         If person.cBFPCList.Any(Function(b) b.cBFPCDetailList.Any(Function(d) Not d.DeactivationDt.HasValue OrElse d.DeactivationDt.Value > Date.Now)) Then

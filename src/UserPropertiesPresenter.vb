@@ -200,7 +200,7 @@ Public Class UserPropertiesPresenter
         View.MakeReadOnly(False)
         View.BindData()
         Dim unitSecurity As IUnitAccess = Setsecurity("User Properties")
-        Dim userinfo As cStaffPerson = View.CurrentMessage
+        Dim userinfo As cStaffPerson = View.currentEntity
         If Not unitSecurity Is Nothing AndAlso unitSecurity.CanEdit Then
             If Not userinfo Is Nothing Then
                 removeInactiveClinicList(userinfo)
@@ -456,7 +456,7 @@ Public Class UserPropertiesPresenter
             Dim encrAppPW As String = pwReset.pwdReset(_systemParamService)
             If Not String.IsNullOrEmpty(encrAppPW) Then
                 Dim updateUserStaffPerson As cStaffPerson
-                updateUserStaffPerson = View.CurrentMessage
+                updateUserStaffPerson = View.currentEntity
                 updateUserStaffPerson.EncrAppPassword = encrAppPW
                 _passWord = pwReset.SetPassword
                 updateUserStaffPerson.PWLockedIn = 0
@@ -508,7 +508,7 @@ Public Class UserPropertiesPresenter
 
         If Not String.IsNullOrEmpty(toAddress) Then
             Dim toStaffPerson As cStaffPerson
-            toStaffPerson = View.CurrentMessage
+            toStaffPerson = View.currentEntity
             _sendEmail = False
             Dim sendEmail1 As Boolean = CheckAndSave()
 
@@ -587,7 +587,7 @@ Public Class UserPropertiesPresenter
         View.setFocus()
         Dim saveUser As Boolean = True
 
-        Dim item As cStaffPerson = View.CurrentMessage
+        Dim item As cStaffPerson = View.currentEntity
         If _userListEntity.CheckIfSaveNeeded Then
             If _strErrorMsg Is Nothing OrElse _strErrorMsg.Length <= 0 Then
                 Try
@@ -710,10 +710,10 @@ Public Class UserPropertiesPresenter
         Dim security As IUnitAccess = Setsecurity("User Properties")
 
         If e.Data Then
-            Dim currentMsg As cStaffPerson = View.CurrentMessage
+            Dim currentPerson As cStaffPerson = View.currentEntity
             Dim clnstfp As cClinicStaff
             Dim clnID As String
-            For Each clnstfp In currentMsg.cClinicStaffList
+            For Each clnstfp In currentPerson.cClinicStaffList
                 clnID = clnstfp.Cln_ID.ToString
                 _clnID.Add(clnID)
 

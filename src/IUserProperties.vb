@@ -7,9 +7,9 @@ Public Interface IUserProperties
     Sub MakeReadOnly(ByVal value As Boolean)
     Sub setFocus()
     ''' <summary>
-    ''' Despite its name, this returns the staff person, not a message.
+    ''' The staff person shown.
     ''' </summary>
-    ReadOnly Property CurrentMessage() As [Interface].BusinessEntities.cStaffPerson
+    ReadOnly Property currentEntity() As [Interface].BusinessEntities.cStaffPerson
 
     Sub userDeactivate()
     Sub removeItem()
