@@ -4,7 +4,7 @@ Imports TALMEBEX.SystemWide.SearchUsers.Interface.BusinessEntities
 
 Imports LoginServiceInterface = TALMEBEX.LoginController.Interface.Services
 Imports LoginServiceProxy = TALMEBEX.LoginController.Services
-Imports LoginServiceEntity = TALMEBEX.Services.SystemAdministration.BusinessObjects
+Imports WB = TALMEBEX.Services.SystemAdministration.BusinessObjects
 
 Namespace EntityTranslators
 
@@ -70,9 +70,9 @@ Namespace EntityTranslators
 
 #Region " Mapping "
         Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cAvailableRole) _
-            As LoginServiceEntity.AvailableRole
+            As WB.AvailableRole
 
-            Dim wk_role As New LoginServiceEntity.AvailableRole
+            Dim wk_role As New WB.AvailableRole
 
             With value
                 wk_role.isNew = .isNew
@@ -86,15 +86,15 @@ Namespace EntityTranslators
             End With
             Return wk_role
         End Function
-        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As LoginServiceEntity.AvailableRole) As cAvailableRole
+        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As WB.AvailableRole) As cAvailableRole
 
-            Dim wk_cl As New cAvailableRole
+            Dim wk_role As New cAvailableRole
 
             Dim wk_RoleUnitList() As cAvailableRoleUnit
             Dim wk_RoleUnitDeletedList() As cAvailableRoleUnit
 
 
-            With wk_cl
+            With wk_role
 
                 'orginial values
                 .OriginalValues.Clear()
@@ -115,7 +115,7 @@ Namespace EntityTranslators
 
             End With
 
-            Return wk_cl
+            Return wk_role
         End Function
 #End Region
 

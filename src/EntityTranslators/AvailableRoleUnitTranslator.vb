@@ -4,7 +4,7 @@ Imports TALMEBEX.SystemWide.SearchUsers.Interface.BusinessEntities
 
 Imports LoginServiceInterface = TALMEBEX.LoginController.Interface.Services
 Imports LoginServiceProxy = TALMEBEX.LoginController.Services
-Imports LoginServiceEntity = TALMEBEX.Services.SystemAdministration.BusinessObjects
+Imports WB = TALMEBEX.Services.SystemAdministration.BusinessObjects
 
 Namespace EntityTranslators
     Public Class AvailableRoleUnitTranslator
@@ -67,9 +67,9 @@ Namespace EntityTranslators
 
 #Region " Mapping "
         Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cAvailableRoleUnit) _
-            As LoginServiceEntity.AvailableRoleUnit
+            As WB.AvailableRoleUnit
 
-            Dim wk_RoleUnit As New LoginServiceEntity.AvailableRoleUnit
+            Dim wk_RoleUnit As New WB.AvailableRoleUnit
 
             With value
                 wk_RoleUnit.isNew = .isNew
@@ -80,7 +80,7 @@ Namespace EntityTranslators
             End With
             Return wk_RoleUnit
         End Function
-        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As LoginServiceEntity.AvailableRoleUnit) As cAvailableRoleUnit
+        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As WB.AvailableRoleUnit) As cAvailableRoleUnit
 
             Dim wk_RoleUnit As New cAvailableRoleUnit
 

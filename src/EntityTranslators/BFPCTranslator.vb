@@ -45,10 +45,9 @@ Namespace EntityTranslators
 
         Private Function GetStfpID() As Guid
             Dim uniqueKey As Guid = Guid.Empty
-            Dim defaultId As Guid = Nothing
             ' Both tests match Guid.Empty, so unless StfpID is set, the signed-in staff ID from a
             ' new LoginService is used.
-            If _stfpId.Equals(defaultId) OrElse _stfpId.Equals(Guid.Empty) Then
+            If _stfpId.Equals(Nothing) OrElse _stfpId.Equals(Guid.Empty) Then
                 Dim loginService As LoginController.Interface.Services.ILoginService = New LoginController.Services.LoginService
                 uniqueKey = loginService.GetStfpID
             Else
@@ -222,16 +221,16 @@ Namespace EntityTranslators
             clientBfpc.LocalModifiedDt = value.ModifyDt.ToLocalTime
             clientBfpc.LocalModifiedDate = value.ModifyDt.ToLocalTime.ToString("MM/dd/yyyy")
 
-            Dim BfpcDetailarrayOfcBFPCDeatils() As [Interface].BusinessEntities.cBFPCDetail
+            Dim bfpcDetailList() As [Interface].BusinessEntities.cBFPCDetail
             ' Detail rows are built by the translator service and wrapped in a ClientList. Deleted
             ' rows below are handled the same way.
-            BfpcDetailarrayOfcBFPCDeatils = service.Translate(Of [Interface].BusinessEntities.cBFPCDetail())(value.BFPCDetailList)
-            clientBfpc.cBFPCDetailList = New Infrastructure.Interface.BusinessEntities.ClientList(Of [Interface].BusinessEntities.cBFPCDetail)(BfpcDetailarrayOfcBFPCDeatils)
+            bfpcDetailList = service.Translate(Of [Interface].BusinessEntities.cBFPCDetail())(value.BFPCDetailList)
+            clientBfpc.cBFPCDetailList = New Infrastructure.Interface.BusinessEntities.ClientList(Of [Interface].BusinessEntities.cBFPCDetail)(bfpcDetailList)
 
 
-            Dim DeletedBfpcDetailarrayOfcBFPCDeatils() As [Interface].BusinessEntities.cBFPCDetail
-            DeletedBfpcDetailarrayOfcBFPCDeatils = service.Translate(Of [Interface].BusinessEntities.cBFPCDetail())(value.BFPCDetailDeletedList)
-            clientBfpc.cBFPCDetailDeletedList = New Infrastructure.Interface.BusinessEntities.ClientList(Of [Interface].BusinessEntities.cBFPCDetail)(DeletedBfpcDetailarrayOfcBFPCDeatils)
+            Dim bfpcDetailDeletedList() As [Interface].BusinessEntities.cBFPCDetail
+            bfpcDetailDeletedList = service.Translate(Of [Interface].BusinessEntities.cBFPCDetail())(value.BFPCDetailDeletedList)
+            clientBfpc.cBFPCDetailDeletedList = New Infrastructure.Interface.BusinessEntities.ClientList(Of [Interface].BusinessEntities.cBFPCDetail)(bfpcDetailDeletedList)
 
 
             Return clientBfpc

@@ -44,10 +44,9 @@ Namespace EntityTranslators
 
         Private Function GetStfpID() As Guid
             Dim uniqueKey As Guid = Guid.Empty
-            Dim defaultId As Guid = Nothing
             ' Both tests match Guid.Empty, so unless StfpID is set, the signed-in staff ID is
             ' used.
-            If _stfpId.Equals(defaultId) OrElse _stfpId.Equals(Guid.Empty) Then
+            If _stfpId.Equals(Nothing) OrElse _stfpId.Equals(Guid.Empty) Then
                 Dim loginService As LoginController.Interface.Services.ILoginService = New LoginController.Services.LoginService
                 uniqueKey = loginService.GetStfpID
             Else
