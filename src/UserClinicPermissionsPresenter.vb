@@ -183,11 +183,9 @@ Public Class UserClinicPermissionsPresenter
                     If _localClinic.ID = _clinicID Then
 
                         _LA = _laService.GetLocalAgencyByFFID(_localClinic.FFLocalAgencyID)
-                        'changes for 1222
                         If Not _userLAList.Contains(_LA) Then
                             _userLAList.Add(_LA)
                         End If
-                        'ends
                     End If
 
                 Next
@@ -406,7 +404,6 @@ Public Class UserClinicPermissionsPresenter
                             _userPermissionListEntity.cStaffPersonList(0).UpdateStfpId = _loginservice.GetStfpID()
                         End If
                     End If
-                    'with changes for audit
                     Dim _userdataset As UserDatasetEntity = _systemAdminService.SaveUser(_enterpriseID.ID, CType(_translator.Translate(Of UserDatasetEntity)(_userPermissionListEntity), UserDatasetEntity))
 
                     ' Replaced with what the service returned, so later change checks compare

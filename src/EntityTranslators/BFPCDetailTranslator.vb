@@ -90,7 +90,6 @@ Namespace EntityTranslators
             serviceDetail.ID = value.ID
             serviceDetail.BFPeerCounselor_ID = value.BFPeerCounselor_ID
 
-            'US2101
             If (Not value.EffectiveDt Is Nothing AndAlso Not value.EffectiveDtAsSaved Is Nothing) AndAlso _
               (value.EffectiveDtAsSaved.Value.ToLocalTime() = value.EffectiveDt.Value) Then
 
@@ -105,7 +104,6 @@ Namespace EntityTranslators
                 serviceDetail.EffectiveDt = value.EffectiveDtAsSaved
             End If
 
-            'US2101
             If (Not value.DeactivationDt Is Nothing AndAlso Not value.DeactivationDtAsSaved Is Nothing) AndAlso _
                           (value.DeactivationDtAsSaved.Value.ToLocalTime() = value.DeactivationDt.Value) Then
                 'Data has not been changed by the user.

@@ -87,7 +87,6 @@ Namespace EntityTranslators
             serviceBfpc.ID = value.ID
             serviceBfpc.Stfp_ID = value.Stfp_ID
 
-            'US2020
             If value.RecordedDtAsSaved.ToLocalTime.Equals(value.RecordedDt) Then
                 'Data has not been changed by the user.
                 serviceBfpc.RecordedDt = value.RecordedDtAsSaved

@@ -49,7 +49,7 @@ Namespace EntityTranslators
         End Property
 
         ''' <summary>
-        ''' Work order 484 - If the user Id is not specified then the system will insert the logged in user ID.
+        ''' If the user Id is not specified then the system will insert the logged in user ID.
         ''' </summary>
         Private Function GetStfpID() As Guid
             Dim retVal As Guid = Guid.Empty

@@ -37,7 +37,7 @@ Namespace EntityTranslators
         End Property
 
         ''' <remarks>
-        ''' Work order 484 - If the user Id is not specified then the system will insert the logged in user ID.
+        ''' If the user Id is not specified then the system will insert the logged in user ID.
         ''' </remarks>
         Private Function GetStfpID() As Guid
             Dim retVal As Guid = Guid.Empty
@@ -142,7 +142,6 @@ Namespace EntityTranslators
                     .StatusEndDtAsSaved = value.StatusEndDt
                     .StatusEndDtDate = Nothing
                 End If
-                'TFS 4940
                 .OriginalValues.Add("StatusEndDt", .StatusEndDt)
                 .StfP_ID = value.StfP_ID
                 .OriginalValues.Add("StfP_ID", value.StfP_ID)
