@@ -123,18 +123,18 @@ Public WriteOnly Property Presenter() As UserPropertiesPresenter
     Private Sub BindCombobox()
         Me.cboStatus.DisplayMember = "LongDc"
         Me.cboStatus.ValueMember = "AssignedCd"
-        Me.cboStatus.DataSource = CType(_bsStaffStatus, BindingSource)
+        Me.cboStatus.DataSource = _bsStaffStatus
 
         Me.cboJobTitle.DisplayMember = "LongDc"
         Me.cboJobTitle.ValueMember = "AssignedCd"
         ' Job title and staff type are given both the full list and the active list, while status
         ' is bound straight to its list.
-        Me.cboJobTitle.MyList = CType(_bsjobDescription, BindingSource)
+        Me.cboJobTitle.MyList = _bsjobDescription
         Me.cboJobTitle.MyActiveList = _presenter.jobDescriptionActive.cCodeList
 
         Me.cboStaffType.DisplayMember = "LongDc"
         Me.cboStaffType.ValueMember = "AssignedCd"
-        Me.cboStaffType.MyList = CType(_bsStaffType, BindingSource)
+        Me.cboStaffType.MyList = _bsStaffType
         Me.cboStaffType.MyActiveList = _presenter.staffTypeActive.cCodeList
 
     End Sub

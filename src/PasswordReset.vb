@@ -114,7 +114,7 @@ Public Class PasswordReset
                 End While
                 'Generate another random number if unacceptable
             Loop While isValid = False
-            password &= Chr(value).ToString
+            password &= Chr(value)
         Next counter
         Return password
     End Function
@@ -134,7 +134,6 @@ Public Class PasswordReset
         Dim lowerCase As Integer = 0
         Dim numeric As Integer = 0
         Dim special As Integer = 0
-        Dim failed As Integer = 0
         Dim asciiValue As Integer
         Dim counter As Integer
 
@@ -153,10 +152,10 @@ Public Class PasswordReset
 
             ' Make sure that the generated password contains the minimum
             ' acceptable values for each type of character
-            If (True = (upperCase < _upperCharsLength)) Then wk_RtnValue = False
-            If (True = (lowerCase < _lowerCharsLength)) Then wk_RtnValue = False
-            If (True = (numeric < _numCharsLength)) Then wk_RtnValue = False
-            If (True = (special < _specialCharsLength)) Then wk_RtnValue = False
+            If upperCase < _upperCharsLength Then wk_RtnValue = False
+            If lowerCase < _lowerCharsLength Then wk_RtnValue = False
+            If numeric < _numCharsLength Then wk_RtnValue = False
+            If special < _specialCharsLength Then wk_RtnValue = False
         Else
             wk_RtnValue = False
         End If

@@ -145,15 +145,15 @@ Partial Public Class UserClinicPermissions
                 _presenter.Data.cStaffPersonList(0).cClinicStaffList(0).cClinicStaffRoleList)
             Else
                 ' This throws when the text is not a GUID.
-                Dim clinicid1 As New Guid(clinicID)
-                Dim clnstfList As cClinicStaff
+                Dim clinicGuid As New Guid(clinicID)
+                Dim clnstf As cClinicStaff
                 ' When no clinic matches, the list keeps its previous binding. When several match,
                 ' the last one wins.
-                For Each clnstfList In _presenter.Data.cStaffPersonList(0).cClinicStaffList
-                    If clnstfList.Cln_ID = clinicid1 Then
+                For Each clnstf In _presenter.Data.cStaffPersonList(0).cClinicStaffList
+                    If clnstf.Cln_ID = clinicGuid Then
                         Me.chklstAssignedRoles.SetBindingSource(Of cAvailableRole, cClinicStaffRole)( _
                       _presenter.Data.cAvailableRoleList, _
-                      clnstfList.cClinicStaffRoleList)
+                      clnstf.cClinicStaffRoleList)
                     End If
                 Next
             End If
@@ -193,15 +193,15 @@ Partial Public Class UserClinicPermissions
 
     Private Sub chkAssignRoles_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkAssignRoles.CheckStateChanged
         ' The single agency and clinic choice is locked while changes apply to every clinic.
-        Me.cboLocalAgency.Enabled = Not CBool(chkAssignRoles.Checked)
-        Me.cboClinic.Enabled = Not CBool(chkAssignRoles.Checked)
+        Me.cboLocalAgency.Enabled = Not chkAssignRoles.Checked
+        Me.cboClinic.Enabled = Not chkAssignRoles.Checked
         ' CheckStateChanged runs before Click, so pending unchecks are left for
         ' chkAssignRoles_Click to replay.
         If chkAssignRoles.Checked AndAlso _unCheckedItem = False Then
-            Dim checkedRole1 As ClientList(Of cAvailableRole)
+            Dim checkedRoles As ClientList(Of cAvailableRole)
             Dim validation As Boolean
-            checkedRole1 = Me.chklstAssignedRoles.GetSelectedList(Of cAvailableRole)()
-            validation = CBool(_presenter.Validate(Nothing, checkedRole1))
+            checkedRoles = Me.chklstAssignedRoles.GetSelectedList(Of cAvailableRole)()
+            validation = CBool(_presenter.Validate(Nothing, checkedRoles))
             If validation = True Then
                 UnAssignRolesToAll()
                 AssignRolesToAll()

@@ -150,8 +150,7 @@ Public Class UserClinicPermissionsPresenter
 
     Public Function Setsecurity(ByVal viewName As String) As IUnitAccess
         Dim _securityService As ISecurityService = WorkItem.Services.Get(Of ISecurityService)(True)
-        Dim _unitAccess As IUnitAccess = _securityService.GetUnitPermission(viewName)
-        Return _unitAccess
+        Return _securityService.GetUnitPermission(viewName)
     End Function
 
     <EventSubscription("User Details", Thread:=ThreadOption.UserInterface)> _
@@ -272,10 +271,10 @@ Public Class UserClinicPermissionsPresenter
 
             If _userPermissionListEntity.cStaffPersonList(0).CacheNr = 255 Then
 
-                _userPermissionListEntity.cStaffPersonList(0).CacheNr = CType(0, Byte)
+                _userPermissionListEntity.cStaffPersonList(0).CacheNr = 0
             Else
 
-                _userPermissionListEntity.cStaffPersonList(0).CacheNr += CType(1, Byte)
+                _userPermissionListEntity.cStaffPersonList(0).CacheNr += 1
             End If
 
         End If
@@ -296,13 +295,12 @@ Public Class UserClinicPermissionsPresenter
     ''' </summary>
     Public Function Validate(ByVal item As cClinicStaff, ByVal selectedRole As ClientList(Of cAvailableRole))
 
-        Dim _result As Boolean = True
         Dim _errorMessage As ClientList(Of cErrorMessage)
         Dim _errorMessageService As IErrorMessageService = WorkItem.Services.Get(Of IErrorMessageService)(True)
         _errorMessage = New ClientList(Of cErrorMessage)()
         _strErrorMsg = New StringBuilder()
         If _userPermissionListEntity IsNot Nothing Then
-            If CType(_userPermissionListEntity.cStaffPersonList(0), cStaffPerson).InActiveClinicsAssigned Then
+            If _userPermissionListEntity.cStaffPersonList(0).InActiveClinicsAssigned Then
                 Dim _error As cErrorMessage = _errorMessageService.GetErrorMessage(2015)
                 _error.PublicErrorDc = String.Format(_error.PublicErrorDc)
                 _errorMessage.Add(_error)
@@ -312,17 +310,15 @@ Public Class UserClinicPermissionsPresenter
         'to make sure each clinic staff id has atleast one role
 
         _businessService = New ArrayList
-        Dim _result1 As Boolean = True
         ' Runs only when an item is passed, but it checks every clinic staff row of the user.
         ' It stops at the first row with no role, so at most one 2007 message is added.
         If Not item Is Nothing Then
-            For Each _clinicstaff As cClinicStaff In CType(_userPermissionListEntity.cStaffPersonList(0), cStaffPerson).cClinicStaffList
+            For Each _clinicstaff As cClinicStaff In _userPermissionListEntity.cStaffPersonList(0).cClinicStaffList
                 If _clinicstaff.cClinicStaffRoleList.Count = 0 Then
                     Dim _error As cErrorMessage = _errorMessageService.GetErrorMessage(2007)
                     _error.PublicErrorDc = String.Format(_error.PublicErrorDc, Data.cStaffPersonList(0).UserID)
 
                     _errorMessage.Add(_error)
-                    _result1 = False
                     Exit For
                 End If
 
@@ -334,18 +330,18 @@ Public Class UserClinicPermissionsPresenter
             ' Each role is keyed by the business service code of its first role unit; roles
             ' without units are skipped. For example, with roles A and B both on service S1, a
             ' message is raised for B.
-            For Each _role As cAvailableRole In CType(selectedRole, ClientList(Of cAvailableRole))
+            For Each _role As cAvailableRole In selectedRole
                 Dim _RoleUnit As ClientList(Of cAvailableRoleUnit) = _role.cAvailableRoleUnitList
                 If _RoleUnit.Count > 0 Then
-                    Dim _serTmp As String = _RoleUnit(0).BusinessServiceCd
-                    If _businessService.Contains(_serTmp) Then
+                    Dim _businessServiceCd As String = _RoleUnit(0).BusinessServiceCd
+                    If _businessService.Contains(_businessServiceCd) Then
                         Dim _error As cErrorMessage = _errorMessageService.GetErrorMessage(2006)
                         _error.PublicErrorDc = String.Format(_error.PublicErrorDc, _role.Name)
                         _strErrorMsg.AppendLine(_error.PublicErrorDc)
                         _errorMessage.Add(_error)
 
                     End If
-                    _businessService.Add(_serTmp)
+                    _businessService.Add(_businessServiceCd)
                 End If
             Next
 
@@ -382,7 +378,7 @@ Public Class UserClinicPermissionsPresenter
 
         ' Saving is refused while the last Validate call recorded duplicate services.
         If _strErrorMsg Is Nothing OrElse _strErrorMsg.Length <= 0 Then
-            Dim _enterpriseID As cStaffPerson = View.currentEntity
+            Dim _staffPerson As cStaffPerson = View.currentEntity
 
             Dim _CheckToSave As Boolean
             _CheckToSave = _userPermissionListEntity IsNot Nothing AndAlso _userPermissionListEntity.CheckIfSaveNeeded()
@@ -404,11 +400,11 @@ Public Class UserClinicPermissionsPresenter
                             _userPermissionListEntity.cStaffPersonList(0).UpdateStfpId = _loginservice.GetStfpID()
                         End If
                     End If
-                    Dim _userdataset As UserDatasetEntity = _systemAdminService.SaveUser(_enterpriseID.ID, CType(_translator.Translate(Of UserDatasetEntity)(_userPermissionListEntity), UserDatasetEntity))
+                    Dim _userdataset As UserDatasetEntity = _systemAdminService.SaveUser(_staffPerson.ID, _translator.Translate(Of UserDatasetEntity)(_userPermissionListEntity))
 
                     ' Replaced with what the service returned, so later change checks compare
                     ' against the saved state.
-                    _userPermissionListEntity = CType(_translator.Translate(Of cUserDatasetEntity)(_userdataset), cUserDatasetEntity)
+                    _userPermissionListEntity = _translator.Translate(Of cUserDatasetEntity)(_userdataset)
 
                     RaiseEvent UpdateUser(Me, New EventArgs)
                     RaiseEvent UpdateBFPC(Me, New EventArgs)

@@ -104,8 +104,7 @@ Public Class UserPropertiesPresenter
 
     Public ReadOnly Property TreeViewData() As ClientList(Of cLocalAgency)
         Get
-            Dim la As ClientList(Of cLocalAgency) = _laService.GetLocalAgencies(False, True)
-            Return la
+            Return _laService.GetLocalAgencies(False, True)
         End Get
 
     End Property
@@ -353,8 +352,6 @@ Public Class UserPropertiesPresenter
         Next
 
         If Not String.IsNullOrEmpty(item.UserID) Then
-            Dim errMessage As New System.Text.StringBuilder
-
             Dim OK As Boolean = ValidateUserID(item)
 
             If Not OK Then
@@ -510,7 +507,7 @@ Public Class UserPropertiesPresenter
             Dim toStaffPerson As cStaffPerson
             toStaffPerson = View.currentEntity
             _sendEmail = False
-            Dim sendEmail1 As Boolean = CheckAndSave()
+            CheckAndSave()
 
             If _sendEmail Then
                 RaiseEvent ShowStatusMessage(Me, New TALMEBEX.Infrastructure.Interface.EventArgs(Of String)("Sending E-Mail..."))
