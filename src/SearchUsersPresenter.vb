@@ -222,8 +222,8 @@ Public Class SearchUsersPresenter
         ' The chosen user and agency are handed on through WorkItem state only if
         ' GetCurrentUser ran. A plain close leaves the state untouched.
         If _userPropertyEntity IsNot Nothing Then
-            WorkItem.State("UserDatasetEntity") = _userPropertyEntity
-            WorkItem.State("LAID") = _userLAFFID
+            WorkItem.State(Constants.WorkItemStateNames.User_DatasetEntity) = _userPropertyEntity
+            WorkItem.State(Constants.WorkItemStateNames.User_LAID) = _userLAFFID
 
         End If
     End Sub

@@ -166,9 +166,9 @@ Public Class UserClinicPermissionsPresenter
 
         Dim _LA As cLocalAgency = Nothing
 
-        If WorkItem.State("UserDatasetEntity") IsNot Nothing Then
-            _userPermissionListEntity = CType(WorkItem.State("UserDatasetEntity"), cUserDatasetEntity)
-            _userClinicID = CType(WorkItem.State("Clinic ID"), ArrayList)
+        If WorkItem.State(Constants.WorkItemStateNames.User_DatasetEntity) IsNot Nothing Then
+            _userPermissionListEntity = CType(WorkItem.State(Constants.WorkItemStateNames.User_DatasetEntity), cUserDatasetEntity)
+            _userClinicID = CType(WorkItem.State(Constants.WorkItemStateNames.User_ClnID), ArrayList)
             ' Each staff row's clinic is matched against the clinic list to find its local
             ' agency. Nothing is loaded when the work item state holds no user entity.
             For Each _staffperson As cClinicStaff _
@@ -522,7 +522,7 @@ Public Class UserClinicPermissionsPresenter
             RaiseEvent SendToggleUserDetails(Me, New EventArgs(Of String, Boolean)("nodeUserDetails", False))
             ' Written back only when closing goes ahead, so whatever next reads this state
             ' gets the entity as saved or as edited.
-            WorkItem.State("UserDatasetEntity") = _userPermissionListEntity
+            WorkItem.State(Constants.WorkItemStateNames.User_DatasetEntity) = _userPermissionListEntity
             OnCloseView()
         End If
     End Sub

@@ -172,7 +172,7 @@ Public Class UserPropertiesPresenter
         RaiseEvent SendToggleUserDetails(Me, New TALMEBEX.Infrastructure.Interface.EventArgs(Of String, Boolean)("nodeUserDetails", True))
         AddSaveTask("Save", "&Save")
 
-        _currentEntity = CType(WorkItem.State("UserDatasetEntity"), cUserDatasetEntity)
+        _currentEntity = CType(WorkItem.State(Constants.WorkItemStateNames.User_DatasetEntity), cUserDatasetEntity)
         If (Not _currentEntity Is Nothing) Then
             RaiseEvent ShowStatusMessage(Me, New TALMEBEX.Infrastructure.Interface.EventArgs(Of String)("Getting User..."))
             System.Windows.Forms.Application.DoEvents()
@@ -716,11 +716,11 @@ Public Class UserPropertiesPresenter
 
             Next
             If _currentEntity Is Nothing Then
-                WorkItem.State("UserDatasetEntity") = Data
+                WorkItem.State(Constants.WorkItemStateNames.User_DatasetEntity) = Data
             Else
-                WorkItem.State("UserDatasetEntity") = _currentEntity
+                WorkItem.State(Constants.WorkItemStateNames.User_DatasetEntity) = _currentEntity
             End If
-            WorkItem.State("Clinic ID") = _clnID
+            WorkItem.State(Constants.WorkItemStateNames.User_ClnID) = _clnID
             OnCloseView()
 
 
