@@ -85,7 +85,7 @@ Public Class PasswordReset
                 Dim wk_strHash As String = wk_encoding.GetString(hash)
                 MessageBox.Show("The new password is " & wk_passwd & vbNewLine & vbNewLine & "Please write down the password.", "Reset Password", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 wk_ReturnPasswd = wk_strHash
-                SetPassword = wk_passwd
+                NewPassword = wk_passwd
 
             End If
         End While
@@ -164,7 +164,7 @@ Public Class PasswordReset
         Return wk_RtnValue
     End Function
 
-    Public Property SetPassword() As String
+    Public Property NewPassword() As String
         Get
             Return _password
         End Get

@@ -187,8 +187,8 @@ Public Class UserPropertiesPresenter
             System.Windows.Forms.Application.DoEvents()
             View.SetCursor(System.Windows.Forms.Cursors.WaitCursor)
 
-            Dim sTaffperson As UserDatasetEntity = _systemAdminService.GetNewUser()
-            _userListEntity = _translator.Translate(Of cUserDatasetEntity)(sTaffperson)
+            Dim newUser As UserDatasetEntity = _systemAdminService.GetNewUser()
+            _userListEntity = _translator.Translate(Of cUserDatasetEntity)(newUser)
             _currentEntity = _userListEntity
         End If
         _staffStatus = _codeService.GetCodeList(135)
@@ -455,7 +455,7 @@ Public Class UserPropertiesPresenter
                 Dim updateUserStaffPerson As cStaffPerson
                 updateUserStaffPerson = View.currentEntity
                 updateUserStaffPerson.EncrAppPassword = encrAppPW
-                _passWord = pwReset.SetPassword
+                _passWord = pwReset.NewPassword
                 updateUserStaffPerson.PWLockedIn = 0
                 Dim pwExpirationDt As Date = New Date(2079, 6, 6)
                 Dim numOfDays As cSystemParameter = _systemParamService.GetSystemParameter("System.PasswordNumberofDaysBeforeExpires")
@@ -496,14 +496,14 @@ Public Class UserPropertiesPresenter
     Public Sub sendEmail(ByVal toUserID As String)
 
 
-        Dim toAddress As String
+        Dim fromAddress As String
 
         Dim userLoginService As TALMEBEX.LoginController.Interface.Services.ILoginService = WorkItem.Services.Get(Of LoginController.Interface.Services.ILoginService)(True)
         Dim fromstfId As Guid = userLoginService.GetStfpID
-        toAddress = _userService.GetUserNameByStaffPersonID(fromstfId).EmailAddress
+        fromAddress = _userService.GetUserNameByStaffPersonID(fromstfId).EmailAddress
 
 
-        If Not String.IsNullOrEmpty(toAddress) Then
+        If Not String.IsNullOrEmpty(fromAddress) Then
             Dim toStaffPerson As cStaffPerson
             toStaffPerson = View.currentEntity
             _sendEmail = False
@@ -518,13 +518,13 @@ Public Class UserPropertiesPresenter
 
                 Try
                     Dim message As New TALMEBEX.Services.SystemAdministration.BusinessObjects.EMailMessage
-                    Dim fromAddr As New MailAddress(toAddress)
+                    Dim fromAddr As New MailAddress(fromAddress)
 
                     Dim toAddr As New MailAddress(toStaffPerson.EmailAddress)
 
 
                     With message
-                        .FromAddress = toAddress
+                        .FromAddress = fromAddress
 
                         .ToAddresses = {toStaffPerson.EmailAddress}
                         .Subject = "WIC Account Information"
