@@ -99,10 +99,8 @@ Public Class UserClinicPermissionsPresenter
             'To include only clinic staff ids which are to be updated (inserted and active)
 
             For Each _staffperson As cClinicStaff In _userPermissionListEntity.cStaffPersonList(0).cClinicStaffList
-                'Enterprise Library Type Checking
-                Dim _stfpClinicEntityID As Object = _staffperson.Cln_ID
                 For Each _clinicList As cClinicList In _la.cClinicListList
-                    If _clinicList.ID = _stfpClinicEntityID Then
+                    If _clinicList.ID = _staffperson.Cln_ID Then
                         If _clinicList.StatusEndDt IsNot Nothing Then
                             ' The end date is turned into local time before comparing with
                             ' today, so a clinic whose end date falls today or earlier is left
