@@ -267,7 +267,7 @@ Public Class UserClinicPermissionsPresenter
     Private Sub UpdateCacheNr()
         If _userPermissionListEntity.cStaffPersonList.Count > 0 Then
 
-            If _userPermissionListEntity.cStaffPersonList(0).CacheNr = 255 Then
+            If _userPermissionListEntity.cStaffPersonList(0).CacheNr = Byte.MaxValue Then
 
                 _userPermissionListEntity.cStaffPersonList(0).CacheNr = 0
             Else

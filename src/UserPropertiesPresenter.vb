@@ -261,7 +261,7 @@ Public Class UserPropertiesPresenter
         Dim hT As New Hashtable
         Dim findList As cClinicStaff
         If _clinicCount <> _userListEntity.cStaffPersonList.Item(0).cClinicStaffList.Count Then
-            If currentStfp.CacheNr = 255 Then
+            If currentStfp.CacheNr = Byte.MaxValue Then
                 currentStfp.CacheNr = 0
             Else
                 currentStfp.CacheNr = currentStfp.CacheNr + 1
@@ -275,7 +275,7 @@ Public Class UserPropertiesPresenter
 
                 _clinicStfpList.FindFirstInTheList(hT, findList)
                 If findList Is Nothing Then
-                    If currentStfp.CacheNr = 255 Then
+                    If currentStfp.CacheNr = Byte.MaxValue Then
                         currentStfp.CacheNr = 0
                     Else
                         currentStfp.CacheNr = currentStfp.CacheNr + 1
