@@ -151,10 +151,10 @@ Public Class UserPropertiesPresenter
         Return security.GetUnitPermission(viewName)
     End Function
 
-    Public Sub New(<ServiceDependency> ByVal systemAdminService As ISystemAdminProxyService, <ServiceDependency> ByVal translator As TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService, <ServiceDependency> value As ICodeService, <ServiceDependency> laService As ILocalAgencyService, <ServiceDependency> sysParamService As ISystemParameterService)
+    Public Sub New(<ServiceDependency> ByVal systemAdminService As ISystemAdminProxyService, <ServiceDependency> ByVal translator As TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService, <ServiceDependency> codeService As ICodeService, <ServiceDependency> laService As ILocalAgencyService, <ServiceDependency> sysParamService As ISystemParameterService)
         _translator = translator
         _systemAdminService = systemAdminService
-        _codeService = value
+        _codeService = codeService
         _laService = laService
         _systemParamService = sysParamService
     End Sub
